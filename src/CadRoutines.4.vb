@@ -1,0 +1,301 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Reflection
+Imports GearTraxSE.CadObjects
+Imports SolidEdgeFramework
+
+Partial Module CadRoutines
+
+#Region "Solid Edge Functions"
+    Public Function CreateCadAxisAtWorm(ByVal objCadPart As Object, ByVal myCenterDist As Double, Scale As Double) As Object
+        Dim objProfile As SolidEdgePart.Profile
+        Dim objLine As Object 'Solidedgeframework.SketchLine
+        Dim objAxis As Object
+
+        objProfile = objCadPart.ProfileSets.Add.Profiles.Add _
+        (objCadPart.RefPlanes(3))
+        ' This draws a horizontal line on plane 3 at height myCenterDist * Scale. A centre
+        ' distance of 40 with Scale 0.001 puts the axis at 0.04.
+        objLine = objProfile.Lines2d.AddBy2Points(0.05, myCenterDist * Scale, -0.05, myCenterDist * Scale)
+        objAxis = objProfile.SetAxisOfRevolution(objLine)
+
+        CreateCadAxisAtWorm = objAxis
+    End Function
+
+    Public Function CreateCadAxisAt00(ByVal objCadPart As Object, mPlane As PartFeaturesALL.PlanesCI) As Object
+        Dim objProfile As SolidEdgePart.Profile
+        Dim objLine As Object        'Solidedgeframework.SketchLine
+        Dim objAxis As Object
+
+        ' Front and Top both use a vertical line through the origin, on planes 1 and 3. Any plane
+        ' not listed here returns Nothing.
+        If mPlane = PartFeaturesALL.PlanesCI.Front Then
+            objProfile = objCadPart.ProfileSets.Add.Profiles.Add(objCadPart.RefPlanes(1))
+            objLine = objProfile.Lines2d.AddBy2Points(0, 0.01, 0, -0.01)
+            objAxis = objProfile.SetAxisOfRevolution(objLine)
+        ElseIf mPlane = PartFeaturesALL.PlanesCI.Top Then
+            objProfile = objCadPart.ProfileSets.Add.Profiles.Add(objCadPart.RefPlanes(3))
+            objLine = objProfile.Lines2d.AddBy2Points(0, 0.01, 0, -0.01)
+            objAxis = objProfile.SetAxisOfRevolution(objLine)
+        ElseIf mPlane = PartFeaturesALL.PlanesCI.Right Then
+            ' Right uses plane 3 as well, but with a horizontal line through the origin.
+            objProfile = objCadPart.ProfileSets.Add.Profiles.Add(objCadPart.RefPlanes(3))
+            objLine = objProfile.Lines2d.AddBy2Points(-0.1, 0, 0.1, 0)
+            objAxis = objProfile.SetAxisOfRevolution(objLine)
+        Else
+            objAxis = Nothing
+        End If
+
+        CreateCadAxisAt00 = objAxis
+    End Function
+
+
+    Public Function CreatePlaneAtAngle(ByVal objCadPart As Object, ByVal objAxis As Object, mPlane As PartFeaturesALL.PlanesCI, dblAngle As Double, DirSE As HelixDirection) As Object  'As SolidEdgePart.RefPlane
+        Dim objRefPlane2 = Nothing         'As SolidEdgePart.RefPlane
+        Dim objDoc As SolidEdgePart.PartDocument
+
+        objDoc = CType(objCadPart, SolidEdgePart.PartDocument)
+
+        If Not objAxis Is Nothing Then
+            If dblAngle < 0 Then    'Negative angles measured in the opposite direction
+                ' 0.017453292519943295 is pi/180, so degrees become radians. A negative angle is
+                ' flipped to its magnitude and placed on the igRight side, so -30 gives 0.5236 rad
+                ' on igRight.
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs((dblAngle * 0.017453292519943295)), SolidEdgePart.ReferenceElementConstants.igRight, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+            Else
+                ' Zero and positive angles are placed on the igLeft side of plane 3, rotated about
+                ' objAxis.
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs((dblAngle * 0.017453292519943295)), SolidEdgePart.ReferenceElementConstants.igLeft, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+            End If
+        Else
+            If DirSE = HelixDirection.igRight Then
+                ' With no axis, the plane turns about plane 3 starting from plane 1. The angle is
+                ' taken from 90 degrees, so an input of 20 gives 70 degrees (1.2217 rad). The
+                ' helix direction picks the side.
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * 0.017453292519943295, SolidEdgePart.ReferenceElementConstants.igLeft, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+            Else
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * 0.017453292519943295, SolidEdgePart.ReferenceElementConstants.igRight, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+            End If
+        End If
+
+        CreatePlaneAtAngle = objRefPlane2
+
+    End Function
+
+    Public Function CreatePlaneAtOffset(ByVal objCadPart As Object, objPlane As Object, ByVal PlaneCI As PartFeaturesALL.PlanesCI, dblDist As Double, ByVal blnFlipDir As Boolean, strName As String) As Object   'SolidEdgePart.RefPlane
+        Dim objRefPlaneReturn As Object  'New SolidEdgePart.RefPlane
+        objRefPlaneReturn = New Object
+
+        If objPlane Is Nothing Then
+            objPlane = objCadPart.RefPlanes(2)
+            ' Front offsets from plane 3, and every other choice offsets from plane 1.
+            If PlaneCI = PartFeaturesALL.PlanesCI.Front Then objPlane = objCadPart.RefPlanes(3) Else objPlane = objCadPart.RefPlanes(1)
+            If blnFlipDir = False Then
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=1)
+            Else
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=SolidEdgePart.ReferenceElementConstants.igRight)
+            End If
+        Else
+            ' Only a strictly positive distance uses side 1. Zero and negative distances use their
+            ' magnitude on the igRight side.
+            If dblDist > 0 Then
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=1)
+            Else
+                objRefPlaneReturn = CType(objCadPart, SolidEdgePart.PartDocument).RefPlanes.AddParallelByDistance(objPlane, Math.Abs(dblDist), SolidEdgePart.ReferenceElementConstants.igRight, Missing.Value, Missing.Value, Missing.Value, Missing.Value)
+            End If
+        End If
+        CreatePlaneAtOffset = objRefPlaneReturn
+    End Function
+
+    Public Function Create3dCurvesSE(ByVal objCadPart As Object, ByVal objPartCI As PartFeaturesALL, ByVal dblPlanePoints As System.Array, ByVal strName As String, ByVal Scale As Double) As SolidEdgePart.KeyPointCurves
+        Dim objDoc As SolidEdgePart.PartDocument
+        objDoc = CType(objCadPart, SolidEdgePart.PartDocument)
+
+        Dim intLoop As Short
+        Dim intInnerLoop As Short
+        Dim intCurveLoop As Integer
+
+        Dim objPoints(7) As SolidEdgeConstants.KeyPointType
+        Dim objfullPoints(7) As System.Array
+        Dim objParent(7) As Object
+        Dim RetArray(7) As Object
+        Dim strPointCoords(23) As Double
+        Dim CadKeyPointCurve As SolidEdgePart.KeyPointCurve
+        Dim dblSweepPoints(,) As Double
+
+        Dim k As Double
+        Dim r As Double
+        Dim z As Double
+        Dim objKeyPointCurves As SolidEdgePart.KeyPointCurves
+
+        objKeyPointCurves = objDoc.Constructions.KeyPointCurves
+
+        ' Three curves are built, one for each sweep index from 0 to 2.
+        intCurveLoop = 0
+        'Need to figure out how many 3D curves we can make from
+        'the spline points
+        For intLoop = 0 To 2
+            dblSweepPoints = objPartCI.Sweep(intLoop)
+
+            'Populate the array of spline points
+            'for this curve
+            For intInnerLoop = 0 To 7
+                'This first and last point on the start and end
+                'curve must be curvature continuous so the
+                'curve will have a smooth transition beween the
+                ' two splines
+
+
+                If intInnerLoop = 0 Then 'First point
+                    objPoints(intInnerLoop) = CType(1, SolidEdgeConstants.KeyPointType)
+                ElseIf intInnerLoop = 7 Then 'Last point
+                    objPoints(intInnerLoop) = CType(2, SolidEdgeConstants.KeyPointType)
+                Else 'All the rest of the points
+                    objPoints(intInnerLoop) = CType(32, SolidEdgeConstants.KeyPointType)
+                End If
+
+                'Get the point coordinates we want to use for the points
+                'that will be used to create the splines
+                k = 0
+                r = intLoop
+                z = intInnerLoop
+
+                ' Each point takes three slots in a row. For curve 1, point 4 and Scale 0.001,
+                ' slots 12 to 14 hold (0.001, 0, 0.004).
+                strPointCoords((intInnerLoop * 3) + 0) = r * Scale
+                strPointCoords((intInnerLoop * 3) + 1) = k * Scale
+                strPointCoords((intInnerLoop * 3) + 2) = z * Scale
+            Next
+
+            Try
+                ' The count 8 must match the eight point types and the 24 coordinates. If any of
+                ' the three curves fails, the whole call returns Nothing after the message.
+                CadKeyPointCurve = objKeyPointCurves.AddEx(8, objfullPoints, objParent, objPoints, strPointCoords, CType(1, SolidEdgePart.KeypointEndConditionConstants), CType(1, SolidEdgePart.KeypointEndConditionConstants))
+            Catch objEx As Exception
+                MessageBox.Show("Solid Edge Is Not able to create the curve required for completing the bevel gear tooth.", "GearTraxSE", MessageBoxButtons.OK)
+                Return Nothing
+            End Try
+
+
+            'Add 3D KeyPoints to Collection of Parent Curves
+            RetArray(intCurveLoop) = CadKeyPointCurve
+
+            'Increment the curve loop count
+            intCurveLoop = intCurveLoop + 1
+        Next
+
+        Create3dCurvesSE = objKeyPointCurves
+    End Function
+
+    Public Function CreatePlaneBy3Points(ByVal objCadPart As Object, ByVal dblPlanePoints As System.Array, ByVal strName As String, ByVal Scale As Double)
+        frmGearTrax.DrawStatusText("Creating 3 point plane")
+
+        Dim MyNewAP As SolidEdgeFramework.Application
+        Dim MyNewAD As SolidEdgePart.PartDocument
+        Dim CoordSys As SolidEdgePart.CoordinateSystem
+        Dim CoordSys1 As SolidEdgePart.CoordinateSystem
+        Dim CoordSys2 As SolidEdgePart.CoordinateSystem
+
+        Dim dblX(3) As Double
+        Dim dblY(3) As Double
+        Dim dblZ(3) As Double
+
+        Dim objNewRefPoints(2) As SolidEdgeGeometry.Edge
+        Dim objNewPoints(2) As SolidEdgeGeometry.Vertex
+        Dim objPointType(2) As SolidEdgeConstants.KeyPointType
+
+        'Get the ActiveDocument.
+        Try
+            ' This attaches to a running Solid Edge instance. The plane goes into that instance's
+            ' active document, not into objCadPart.
+            MyNewAP = GetObject(, "SolidEdge.Application")
+        Catch ex As Exception
+            Err.Clear()
+        End Try
+        MyNewAD = CType(MyNewAP.ActiveDocument, SolidEdgePart.PartDocument)
+
+        ' Each row of dblPlanePoints is one point. Column 2 becomes the second coordinate and
+        ' column 1, negated, becomes the third. So (1, 2, 3) with Scale 0.001 gives (0.001, 0.003,
+        ' -0.002).
+        dblX(0) = dblPlanePoints(0, 0) * Scale
+        dblX(2) = -dblPlanePoints(0, 1) * Scale
+        dblX(1) = dblPlanePoints(0, 2) * Scale
+
+        dblY(0) = dblPlanePoints(1, 0) * Scale
+        dblY(2) = -dblPlanePoints(1, 1) * Scale
+        dblY(1) = dblPlanePoints(1, 2) * Scale
+
+        dblZ(0) = dblPlanePoints(2, 0) * Scale
+        dblZ(2) = -dblPlanePoints(2, 1) * Scale
+        dblZ(1) = dblPlanePoints(2, 2) * Scale
+
+        ' Each coordinate system has its origin at one point and no rotation. Its axis then stands
+        ' in for that point in AddBy3Points.
+        CoordSys = MyNewAD.CoordinateSystems.Add(dblX(0), dblX(1), dblX(2), 0, 0, 0)
+        CoordSys1 = MyNewAD.CoordinateSystems.Add(dblY(0), dblY(1), dblY(2), 0, 0, 0)
+        CoordSys2 = MyNewAD.CoordinateSystems.Add(dblZ(0), dblZ(1), dblZ(2), 0, 0, 0)
+
+        'Make the coordinates systems invisible to the user
+        CoordSys.Visible = False
+        CoordSys1.Visible = False
+        CoordSys2.Visible = False
+
+        objNewRefPoints(0) = CoordSys.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
+        objNewRefPoints(1) = CoordSys1.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
+        objNewRefPoints(2) = CoordSys2.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
+
+        objPointType(0) = CType(1, SolidEdgeConstants.KeyPointType)
+        objPointType(1) = CType(1, SolidEdgeConstants.KeyPointType)
+        objPointType(2) = CType(1, SolidEdgeConstants.KeyPointType)
+
+        Dim plane3 As SolidEdgePart.RefPlane
+        plane3 = MyNewAD.RefPlanes.AddBy3Points(3, objNewRefPoints, objPointType, False)
+
+        plane3.Visible = False
+
+        Return plane3
+    End Function
+
+    ''' <summary>
+    ''' The value is the number of metres in one model unit, read from objComponent.Units. Inches
+    ''' give 0.0254 and anything else gives 0.001.
+    ''' </summary>
+    Public Function CadScale(ByVal objComponent As Object, ByVal Units As CadObjects.CadUnits) As Double
+        If objComponent.Units = ciUnits.Inches Then
+            CadScale = 0.0254 'M to Inch
+        Else
+            CadScale = 0.001 'M to mm
+        End If
+    End Function
+
+    ''' <summary>
+    ''' This only posts the status text and always returns 0.
+    ''' </summary>
+    Public Function CreateToothEntitiesOnly(ByVal myAPorComp As Object, ByVal intOption As Short, ByVal strSketchNameOptional As String, ByVal blnIsCrownedSpur As Boolean, ByVal blnCreateWithHelix As Boolean) As Short
+        frmGearTrax.DrawStatusText("Creating tooth entities")
+
+        CreateToothEntitiesOnly = 0
+    End Function
+
+    Public Function GetOpenSketch(ByRef objCadPartRET As Object) As Object
+        Dim myActiveSketch As SolidEdgePart.Profile
+
+        ' This keeps the application in objCAD for the module. The sketch returned is the one open
+        ' in its active document.
+        objCAD = GetCAD()
+
+        myActiveSketch = CType(CType(objCAD.ActiveDocument, SolidEdgeFramework.SolidEdgeDocument).ActiveSketch, SolidEdgePart.Profile)  'SolidEdgeFramework Profile
+
+        GetOpenSketch = myActiveSketch
+    End Function
+    Private Function InsertHelixCut(objPart As Object, Sketch As Object, Helix As Object, strName As String, isCut As Boolean) As Collection
+        frmGearTrax.DrawStatusText("Cutting: " & strName)
+
+        InsertHelixCut = New Collection
+    End Function
+    Private Function CreateCycloidalHelix(objCadPart As Object, DiaWorm As Double, CenterDistance As Double, ZDistance As Double, Threads As Integer, Teeth As Integer, dblRevs As Double, sngStartAngle As Single, intDirection As Integer, blnCCW As Boolean, strHelixName As String, Scale As Double) As Object
+        CreateCycloidalHelix = Nothing
+    End Function
+#End Region
+End Module

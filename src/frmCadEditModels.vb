@@ -1,0 +1,994 @@
+Imports System.Runtime.Serialization
+Imports System.Runtime.Serialization.Formatters.Soap
+
+Public Class frmCadEditModels
+    Protected m_strConfigInternalIDs() As String
+    ''' <summary>
+    ''' RestoreOriginanlComponent copies the saved settings into this object.
+    ''' </summary>
+    Private objChance As Object
+    ''' <summary>
+    ''' This is the temporary SOAP copy used to restore the original component. It lives in the
+    ''' application startup folder and is removed in FormClosing.
+    ''' </summary>
+    Private m_strFullPathName As String = Application.StartupPath & "\SaveForEdit.xml"
+    ''' <summary>
+    ''' Runs the stages in order: base revolve, tooth sketch, tooth extrusion. Each stage runs only
+    ''' while the earlier ones returned "", so the first non-empty message stops the chain and is
+    ''' returned.
+    ''' </summary>
+    Public Function UpdateSplineInternal(ByVal objCad As Object, ByVal strName As String, _
+                                         ByVal objCadPart As Object) As String
+        Dim strTemp As String
+
+        strTemp = ""
+
+        strTemp = UpdateSplineInternalBase(objCad, objCadPart, grdEditModels.SelectedObject, "SketchRevolve" & strName)
+        If strTemp = "" Then   'axial profile
+            strTemp = UpdateSplineToothSketch(objCad, objCadPart, grdEditModels.SelectedObject, "SketchTooth" & strName)
+        End If
+
+
+        If strTemp = "" Then
+            strTemp = UpdateSplineToothExtrusion(objCad, objCadPart, grdEditModels.SelectedObject)
+        End If
+
+
+        Return strTemp
+    End Function
+
+    Public Function UpdateSplineInternalBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                             ByVal objPartCI As Object, _
+                                         ByVal strSketchName As String) As String
+        Dim dblModifyFaceWidth, dblBaseCircleRadius As Double
+        Dim dblPlaneLocationX, PlaneLocationY, PlaneLocationZ As Double
+        Dim dblFaceWidth As Double
+        Dim dblCS() As Double
+        Dim blnRackTooth As Boolean
+        Dim objTeq As SolidEdgeFramework.Application
+
+        Dim strResults As String
+
+        Dim blnUseOverRide As Boolean
+
+
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' This uses the same staged chain as the internal spline. The base stage is delegated to
+    ''' UpdateSpurBase.
+    ''' </summary>
+    Public Function UpdateSplineExternal(ByVal objCad As Object, ByVal strName As String, _
+                                         ByVal objCadPart As Object) As String
+        Dim strTemp As String
+
+        strTemp = ""
+
+        strTemp = UpdateSplineExternalBase(objCad, objCadPart, grdEditModels.SelectedObject, "SketchRevolve" & strName)
+        If strTemp = "" Then   'axial profile
+            strTemp = UpdateSplineToothSketch(objCad, objCadPart, grdEditModels.SelectedObject, "SketchTooth" & strName)
+        End If
+
+
+        If strTemp = "" Then
+            strTemp = UpdateSplineToothExtrusion(objCad, objCadPart, grdEditModels.SelectedObject)
+        End If
+
+
+        Return strTemp
+    End Function
+
+    Public Function UpdateSplineExternalBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                             ByVal objPartCI As Object, _
+                                         ByVal strSketchName As String) As String
+        Return UpdateSpurBase(objCad, objCadPart, objPartCI, strSketchName)
+
+    End Function
+    Public Function UpdateSplineToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As Object, _
+                               ByVal strSketchName As String) As String
+        Dim dblModifyFaceWidth, dblBaseCircleRadius As Double
+        Dim dblPlaneLocationX, dblPlaneLocationY, dblPlaneLocationZ As Double
+        Dim dblFaceWidth As Double
+        Dim dblCS() As Double
+        Dim blnRackTooth As Boolean
+
+        Dim strResults As String
+        Dim blnUseOverRide As Boolean
+        Dim objTeq As SolidEdgeFramework.Application
+
+        Return ""
+
+    End Function
+    Public Function UpdateSplineToothExtrusion(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                               ByVal objPartCI As Object) As String
+        Dim blnRackTooth As Boolean
+
+        Dim strSketchName As String = CStr(objPartCI.PartCAD(Nothing, False).SketchExtrudeTooth.Name)
+        Dim dblFaceWidth As Double = objPartCI.dblFaceWidth / 2      'half of face width for spline interference
+
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' This uses the same staged chain as the splines. The helical sketch and helix results are
+    ''' discarded, so those two stages never stop the tooth extrusion from running.
+    ''' </summary>
+    Public Function UpdateSpur(ByVal objCad As Object, ByVal strName As String, _
+                               ByVal objCadPart As Object, ByVal myAP As AssyPosition) As String
+        Dim strTemp As String
+
+        strTemp = ""
+
+        strTemp = UpdateSpurBase(objCad, objCadPart, grdEditModels.SelectedObject, "SketchRevolve" & strName)
+        If strTemp = "" Then   'axial profile
+            strTemp = UpdateSpurToothSketch(objCad, objCadPart, CType(grdEditModels.SelectedObject, Spur), myAP, "SketchTooth" & strName)
+        End If
+        If strTemp = "" Then
+            UpdateSpurHelicalSketch(objCad, objCadPart, grdEditModels.SelectedObject, "SketchHelix" & strName)
+        End If
+        If strTemp = "" Then   'helical geartrax
+            UpdateSpurHelix(objCad, objCadPart, myAP, grdEditModels.SelectedObject, "GearHelix" & strName)
+        End If
+
+        If strTemp = "" Then
+            strTemp = UpdateSpurToothExtrusion(objCad, objCadPart, CType(grdEditModels.SelectedObject, Spur), myAP)
+        End If
+
+
+        Return strTemp
+    End Function
+
+    Public Function UpdateSpurBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As Object, _
+                               ByVal strSketchName As String) As String
+        Dim dblModifyFaceWidth, dblBaseCircleRadius As Double
+        Dim dblPlaneLocationX, PlaneLocationY, PlaneLocationZ As Double
+        Dim dblFaceWidth As Double
+        Dim dblCS() As Double
+        Dim blnRackTooth As Boolean
+
+
+        Dim strResults As String
+
+        Dim blnUseOverRide As Boolean
+
+        Return ""
+
+    End Function
+    Public Function UpdateSpurHelicalSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As Object, _
+                               ByVal strSketchName As String) As String
+        Dim dblConversion As Double
+        Dim dblGearTooth(,) As Double
+        Dim dblBaseRadius As Double
+        Dim dblBaseCircleRadius As Double
+        Dim intDecimals As Integer
+        Dim strResults As String
+        Dim blnUseOverRide As Boolean
+
+
+        ' Angles up to 0.001 are treated as straight teeth.
+        If objPartCI.dblHelicalAngle > 0.001 Then   'helical gears
+            ' 0.0254 is metres per inch. For example, objPartCI.inch = 1 gives 0.0254.
+            dblConversion = 0.0254 / objPartCI.inch
+
+        End If
+
+        Return ""
+
+    End Function
+
+    Public Function UpdateSpurHelix(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                     ByVal myAP As AssyPosition, _
+                                   ByVal objPartCI As Object, ByVal strCutName As String) As String
+
+        Dim dblConversion As Double
+        Dim intDecimals As Integer
+        Dim strResults As String
+        Dim blnUseOverRide As Boolean
+
+        If objPartCI.dblHelicalAngle > 0.001 Then   'helical gears
+
+        End If
+
+        Return ""
+    End Function
+
+    Public Function UpdateSpurToothExtrusion(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Spur, ByVal myAP As AssyPosition) As String
+        Dim blnRackTooth As Boolean
+        Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
+        Dim dblFaceWidth As Double = objPartCI.dblFaceWidth / 2.0       'half of face width for spline interference
+
+        Return ""
+    End Function
+
+    Public Function UpdateSpurToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As Spur, ByVal myAP As AssyPosition, _
+                               ByVal strSketchName As String) As String
+
+        Dim dblModifyFaceWidth, dblBaseCircleRadius As Double
+        Dim dblPlaneLocationX, dblPlaneLocationY, dblPlaneLocationZ As Double
+        Dim dblFaceWidth As Double
+        Dim dblCS() As Double
+        Dim blnRackTooth As Boolean
+
+        Dim strResults As String
+        Dim blnUseOverRide As Boolean
+
+        Return ""
+
+    End Function
+
+    Private Function UpdateSketchWithSpline(ByVal objCadPart As Object, ByVal objPartCI As Object, _
+                                            ByVal strSketchName As String, ByVal intLineCheck As Short, _
+                                            ByVal intArcCheck As Short) As String
+
+        Return ""
+    End Function
+
+
+    ''' <summary>
+    ''' Base revolve, then tooth sketch, then tooth extrusion. Each runs only while the earlier
+    ''' steps returned "".
+    ''' </summary>
+    Public Function UpdateSprocket(ByVal objCad As Object, ByVal strName As String, _
+                                   ByVal objCadPart As Object, ByVal myAP As AssyPosition) As String
+        Dim strTemp As String
+
+        strTemp = ""
+
+        strTemp = UpdateSprocketBase(objCad, objCadPart, grdEditModels.SelectedObject, myAP, "SketchRevolve" & strName)
+        If strTemp = "" Then   'axial profile
+            strTemp = UpdateSprocketToothSketch(objCad, objCadPart, CType(grdEditModels.SelectedObject, Sprocket), myAP, "SketchTooth" & strName)
+        End If
+        If strTemp = "" Then
+
+            strTemp = UpdateSprocketToothExtrusion(objCad, objCadPart, CType(grdEditModels.SelectedObject, Sprocket), myAP)
+        End If
+
+
+        Return strTemp
+    End Function
+
+    Public Function UpdateSprocketToothExtrusion(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Sprocket, ByVal myAP As AssyPosition) As String
+        Dim dblToothFace As Double = objPartCI.dblSprocketThickness
+        Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
+
+        Return ""
+    End Function
+
+    Public Function UpdateBeltPulley(ByVal objCad As Object, ByVal strName As String, _
+                                   ByVal objCadPart As Object) As String
+
+        Return UpdateBeltPulleyBase(objCad, objCadPart, grdEditModels.SelectedObject, Nothing, "SketchRevolve" & strName)
+    End Function
+
+    Public Function UpdateBeltPulleyBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                         ByVal objPartCI As BeltPulley, ByVal myAP As AssyPosition, _
+                               ByVal strSketchName As String) As String
+        Dim strResults As String = ""
+
+        Dim dblBeltStart As Double
+        Dim blnUseOverRide As Boolean
+
+        With objPartCI
+
+            Select Case .Belt_Section
+                ' Belt sections below 10 take this branch.
+                Case Is < 10
+
+            End Select
+
+            ' A single groove and multiple grooves are handled separately.
+            Select Case .intNumberOfGrooves
+                Case 1
+
+                Case Else
+                    'multi-belt
+            End Select
+
+        End With
+
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' After the base revolve, tooth sketches "ToothSketch1" to "ToothSketch8" are updated in turn.
+    ''' Once any step returns a message, the rest are skipped.
+    ''' </summary>
+    Public Function UpdateBevel(ByVal objCad As Object, ByVal strName As String, _
+                                   ByVal objCadPart As Object, ByVal myAP As AssyPosition) As String
+
+        Dim objBev1 As Bevel = grdEditModels.SelectedObject
+        Dim intIndex As Short
+        Dim strResults As String = ""
+
+
+        strResults = UpdateBevelBase(objCad, objCadPart, objBev1, myAP, "SketchRevolve" & strName)
+        For intIndex = 1 To 8
+            If strResults = "" Then
+                strResults = UpdateBevelToothSketch(objCad, objCadPart, objBev1, myAP, intIndex)
+            End If
+        Next intIndex
+
+        Return strResults
+    End Function
+
+    Public Function UpdateBevelToothSketchGetDefinition(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                                   ByVal objPartCI As Bevel, ByVal myAP As AssyPosition, _
+                                                   ByVal intIndex As Integer) As String
+
+        Dim strSketchName As String = "ToothSketch" & intIndex.ToString
+
+
+        Return ""
+
+    End Function
+
+    Public Function UpdateBevelToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                                   ByVal objPartCI As Bevel, ByVal myAP As AssyPosition, _
+                                                   ByVal intIndex As Integer) As String
+        Dim strSketchName As String = "ToothSketch" & intIndex.ToString
+        Return ""
+    End Function 'UpdateBevelToothSketch
+
+
+    Public Function Edit3PointPlane(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal dblPoints(,) As Double, ByVal str3DSketchName As String, ByVal strPlaneName As String) As String
+        ' 0.0254 is metres per inch. For example, objPartCI.inch = 1 gives 0.0254.
+        Dim dblConversion As Double = 0.0254 / objPartCI.inch
+        Return False
+    End Function
+
+    Public Function UpdateBevelBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                         ByVal objPartCI As Object, ByVal myAP As AssyPosition, _
+                               ByVal strSketchName As String) As String
+
+        Dim objPart As Bevel = objPartCI
+
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Base revolve, then tooth sketch, then tooth extrusion. Each runs only while the earlier
+    ''' steps returned "".
+    ''' </summary>
+    Public Function UpdateGearBelt(ByVal objCad As Object, ByVal strName As String, _
+                               ByVal objCadPart As Object, ByVal myAP As AssyPosition) As String
+        Dim strTemp As String
+
+        strTemp = ""
+
+        strTemp = UpdateGearBeltBase(objCad, objCadPart, grdEditModels.SelectedObject, myAP, "SketchRevolve" & strName)
+
+        If strTemp = "" Then   'axial profile
+            strTemp = UpdateGearBeltToothSketch(objCad, objCadPart, CType(grdEditModels.SelectedObject, GearBelt), myAP)
+        End If
+
+        If strTemp = "" Then
+            strTemp = UpdateGearBeltToothExtrusion(objCad, objCadPart, CType(grdEditModels.SelectedObject, GearBelt), myAP)
+        End If
+
+
+        Return strTemp
+    End Function
+    Public Function UpdateGearBeltToothExtrusion(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As GearBelt, ByVal myAP As AssyPosition) As String
+
+        Dim blnRackTooth As Boolean
+
+
+        Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
+        Dim dblFaceWidth As Double = objPartCI.dblToothWidth / 2     'half of face width for spline interference
+
+        Return ""
+    End Function
+
+    Public Function UpdateGearBeltToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As GearBelt, ByVal myAP As AssyPosition) As String
+
+        Dim objCS() As Double
+
+        Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.SketchCI.SketchName
+
+        Return ""
+
+    End Function
+
+    Public Function UpdateGearBeltBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                         ByVal objPartCI As Object, ByVal myAP As AssyPosition, ByVal _
+                                       strSketchName As String) As String
+
+        Dim dblModifyFaceWidth, dblBaseCircleRadius As Double
+        Dim dblPlaneLocationX, PlaneLocationY, PlaneLocationZ As Double
+        Dim dblFaceWidth As Double
+        Dim dblCS() As Double
+        Dim blnRackTooth As Boolean
+
+        Dim strResults As String
+
+        Dim blnUseOverRide As Boolean
+
+        ' Only a GearBelt goes on to the flange handling.
+        If TypeOf objPartCI Is GearBelt Then
+
+        Else
+            Return False
+        End If
+
+        ' Each flange option has its own branch.
+        Select Case CType(objPartCI, GearBelt).Flange_Creation
+            Case GearBelt.FlangeCreation.No_Flange
+
+            Case GearBelt.FlangeCreation.Standard_Flange
+
+            Case GearBelt.FlangeCreation.Cast_Flange
+
+            Case GearBelt.FlangeCreation.Single_Cast_Flange
+
+        End Select
+
+
+        Return ""
+    End Function
+
+    Public Function DeleteSketchEntities(ByVal objCadPart As Object, ByVal objSketch As Object, ByVal blnLeaveAxis As Boolean) As Boolean
+
+
+        Return True
+    End Function
+
+    Public Function UpdateSprocketBase(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                       ByVal objPartCI As Object, ByVal myAP As AssyPosition, ByVal _
+                                     strSketchName As String) As String
+
+        Dim strResults As String
+        ' Anything other than a Sprocket returns "", which callers treat as no message.
+        If TypeOf objPartCI Is Sprocket Then
+
+        Else
+            Return ""
+        End If
+
+        Dim objCS() As Double
+        Dim blnUseOverRide As Boolean
+
+        Dim objPart As Sprocket = objPartCI
+
+        Return ""
+    End Function
+
+    Public Function UpdateSprocketToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
+                                   ByVal objPartCI As Sprocket, ByVal myAP As AssyPosition, _
+                               ByVal strSketchName As String) As String
+        Return ""
+    End Function
+
+    Public Function UpdateAllBore(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal strSketchName As String, ByVal intEntityRef As Short) As String
+        Dim objLine1 As LineCI
+
+        Dim blnUseOverRide As Boolean
+
+
+        ' Worm gear sets are skipped. A bore sketch with no entity collection, or with fewer than
+        ' 2 entities, also returns "" without reading any line.
+        If TypeOf objPartCI Is WormGearSet Then
+            Return ""
+        ElseIf objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities Is Nothing Then
+            Return ""
+        ElseIf objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities.count < 2 Then
+            Return ""
+        End If
+
+        objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(intEntityRef)
+
+        objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(1)
+
+        objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(3)
+
+        ' Rounding both spans to 4 decimals keeps floating noise from deciding the branch. For
+        ' example, 0.50000001 and 0.5 both round to 0.5. Entity 6 is read when the rounded values
+        ' match, and entity 4 otherwise.
+        If Math.Abs(Math.Round(objLine1.Xs - objLine1.Xe, 4)) = Math.Round(objLine1.Ys - objLine1.Ye, 4) Then
+            objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(6)
+        Else
+            objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(4)
+        End If
+        Return ""
+    End Function
+
+    Public Function UpdateAllPattern(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal strPatternName As String) As String
+
+        Return ""
+
+    End Function
+    Private Function GetRevolutionName(ByVal objCadPart As Object, ByVal intIndex As Short) As String
+
+        Return ""
+
+    End Function
+    Private Function GetSketchName(ByVal objCadPart As Object, ByVal intIndex As Short) As String
+
+        Return ""
+
+    End Function
+
+    Public Function UpdateAllAuxiliarySketch(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal objAux As ExtrudeCI, ByVal strSketchName As String) As String
+
+
+        Return ""
+    End Function
+
+    Private Sub frmCadEditModels_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If grdEditModels.SelectedObject Is Nothing Then
+        Else
+            ' The question asks whether to keep the new settings, so only the No answer restores
+            ' the saved copy.
+            If MessageBox.Show("Closing the form will restore the original settings.  Do you want to keep the new settings?", "GearTraxSE", MessageBoxButtons.YesNo) = DialogResult.No Then
+                ' This must run before SelectedObject is cleared on the next line, because the
+                ' restore chooses which Duplicate routine to call from the type of the selected
+                ' object.
+                RestoreOriginanlComponent()
+                grdEditModels.SelectedObject = Nothing
+            End If
+        End If
+        ' The saved copy is deleted on every close, whichever answer was given, so no restore is
+        ' possible after the form has closed. File.Delete does not throw when the file is already
+        ' absent.
+        IO.File.Delete(m_strFullPathName)
+    End Sub
+
+    ''' <summary>
+    ''' Places the form 150 pixels right of and 5 pixels below the main window's top-left corner,
+    ''' then fills the configuration list.
+    ''' </summary>
+    Private Sub frmCadEditModels_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Dim myPoint As Point
+
+        myPoint.X = (150 + DefaultGTX.objGearTeq.Location.X)
+        myPoint.Y = (5 + DefaultGTX.objGearTeq.Location.Y)
+
+        Me.Location = myPoint
+        UpdateAllConfigList()
+    End Sub
+    Private Sub UpdateAllConfigList()
+
+
+    End Sub
+
+    ''' <summary>
+    ''' Returns "0" when reading from a file is requested, and also when the item cannot be read,
+    ''' because any exception while reading falls back to the default.
+    ''' </summary>
+    Public Function strCustomInfo(ByVal objCadPart As Object, ByVal strConfigName As String, ByVal blnFromFile As Boolean, ByVal InfoName As String) As String
+        Dim strValue As String = "0"
+
+        If Not blnFromFile Then
+            Try
+                strValue = CStr(objCadPart.Item(InfoName).Value)
+            Catch ex As Exception
+            End Try
+        End If
+
+        Return strValue
+    End Function
+
+    ''' <summary>
+    ''' Order matters here: RestoreOriginanlComponent picks its copy routine from the type of
+    ''' SelectedObject, and after this line SelectedObject is Nothing, so none of its type branches
+    ''' match.
+    ''' </summary>
+    Private Sub btnReload_Click(sender As Object, e As EventArgs) Handles btnReload.Click
+        grdEditModels.SelectedObject = Nothing
+        RestoreOriginanlComponent()
+        UpdateAllConfigList()
+    End Sub
+
+    Private Sub cboConfigList_Click(sender As Object, e As EventArgs) Handles cboConfigList.Click
+
+    End Sub
+
+    Private Sub cboConfigList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboConfigList.SelectedIndexChanged
+
+    End Sub
+
+    ''' <summary>
+    ''' The restore prompt comes from FormClosing, so Cancel and OK both pass through it.
+    ''' </summary>
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Pushes the grid's settings into the CAD part. blnCreatingModel stays True while the update
+    ''' runs and is reset on every exit path after it is set. The active-component check exits
+    ''' before the flag is set.
+    ''' </summary>
+    Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdateCAD.Click
+        If grdEditModels.SelectedObject IsNot Nothing Then
+            If Default1.ComponentActive() <> ComponentActiveType.ComponentActive Then
+                MessageBox.Show("A component must be selected (active) in the GearTeq property grid.", "GearTraxSE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
+                Exit Sub
+            End If
+
+            My.Forms.frmGearTrax.blnCreatingModel = True
+
+            Dim blnResult As Boolean
+            Dim objCadPart As Object = Nothing
+            Dim strConfigName As String = ""
+            Dim strMsg As String = ""
+            Dim strTemp As String
+            Dim objCad As SolidEdgeFramework.Application = CType(CadRoutines.GetCAD(), SolidEdgeFramework.Application)
+
+            ' The configuration name becomes the suffix of each feature name. For example,
+            ' "Default" gives "SketchRevolveDefault" and "PatternDefault". With no selection the
+            ' bare prefixes are used.
+            strConfigName = cboConfigList.Text
+            Dim myAP As AssyPosition = Nothing
+
+            ' Spur racks and worm gear sets stop the update with a message. Any type without a
+            ' branch here still falls through to the bore, keyway, auxiliary sketch and pattern
+            ' steps below.
+            If TypeOf grdEditModels.SelectedObject Is Spur Then
+                If CType(grdEditModels.SelectedObject, Spur).External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
+                    MessageBox.Show("Racks cannot be updated with this release of GearTraxSE", "GearTraxSE", MessageBoxButtons.OK)
+                    blnResult = False
+                    My.Forms.frmGearTrax.blnCreatingModel = False
+                    Exit Sub
+                End If
+                ' Each stage's message is appended on its own line, and an empty string means no
+                ' message. The collected text is shown once, at the end.
+                strTemp = UpdateSpur(objCad, strConfigName, objCadPart, myAP)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is Bevel Then
+                ' The bevel is set to recalculate before its CAD features are updated.
+                CType(grdEditModels.SelectedObject, Bevel).Recalculate = True
+                strTemp = UpdateBevel(objCad, strConfigName, objCadPart, myAP)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is Sprocket Then
+                strTemp = UpdateSprocket(objCad, strConfigName, objCadPart, myAP)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is GearBelt Then
+                strTemp = UpdateGearBelt(objCad, strConfigName, objCadPart, myAP)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is BeltPulley Then
+                strTemp = UpdateBeltPulley(objCad, strConfigName, objCadPart)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is SplineExternal Then
+                strTemp = UpdateSplineExternal(objCad, strConfigName, objCadPart)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is SplineInternal Then
+                strTemp = UpdateSplineInternal(objCad, strConfigName, objCadPart)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+                strTemp = ""
+            ElseIf TypeOf grdEditModels.SelectedObject Is WormGearSet Then
+                MessageBox.Show("Worm gears cannot be updated with this release of GearTraxSE", "GearTraxSE", MessageBoxButtons.OK)
+                blnResult = False
+                My.Forms.frmGearTrax.blnCreatingModel = False
+                Exit Sub
+            End If
+
+            strTemp = UpdateAllBore(objCad, objCadPart, grdEditModels.SelectedObject, "BoreRevolveSketch", 2)
+
+            strTemp = UpdateKeyway(objCad, objCadPart, grdEditModels.SelectedObject)
+            If strTemp <> "" Then
+                strMsg = strMsg & vbCrLf & strTemp
+            End If
+            strTemp = ""
+
+            ' The auxiliary sketch is read late-bound from the selected object's PartCAD(Nothing,
+            ' False).
+            strTemp = UpdateAllAuxiliarySketch(objCad, objCadPart, grdEditModels.SelectedObject, grdEditModels.SelectedObject.PartCAD(Nothing, False).AuxiliarySketch, "AuxiliarySketch" & strConfigName)
+            If strTemp <> "" Then
+                strMsg = strMsg & vbCrLf & strTemp
+            End If
+            strTemp = ""
+
+            strTemp = UpdateAllPattern(objCad, objCadPart, grdEditModels.SelectedObject, "Pattern" & strConfigName)
+            If strTemp <> "" Then
+                strMsg = strMsg & vbCrLf & strTemp
+            End If
+            strTemp = ""
+
+            ' Custom properties are written with "UPDATE" before the CAD states are restored.
+            CadRoutines.ProcessCustomProperty(grdEditModels.SelectedObject, objCadPart, "", "", "UPDATE")
+            CadRoutines.RestoreStates(objCad, objCadPart)
+
+            If strMsg <> "" Then
+                MessageBox.Show(strMsg, "GearTraxSE", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+
+            My.Forms.frmGearTrax.blnCreatingModel = False
+        End If
+    End Sub
+
+    Public Function UpdateHub(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal blnSide1 As Boolean) As String
+
+        Return ""
+    End Function
+
+    Public Function UpdateKeyway(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object) As String
+
+        Return ""
+    End Function
+
+    Private Sub btnRefresh_Click(sender As Object, e As EventArgs)
+        My.Forms.frmGearTrax.picScreen.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Writes a SOAP copy of the component to m_strFullPathName so that cancel or reload can copy
+    ''' the original values back. The SoapFormatter needs the object's type to be serializable,
+    ''' otherwise Serialize throws.
+    ''' </summary>
+    Private Sub MakeDuplicate(ByVal objSave As Object)
+        Dim myFormatter As New SoapFormatter(Nothing, New StreamingContext(StreamingContextStates.File))
+        ' FileMode.Create overwrites any earlier copy, so only the most recently saved component
+        ' can be restored.
+        Dim myStream As New IO.FileStream(m_strFullPathName, IO.FileMode.Create)
+
+        myFormatter.Serialize(myStream, objSave)
+        ' Closing the stream releases the file, so RestoreOriginanlComponent can later open it
+        ' with FileMode.Open.
+        myStream.Close()
+    End Sub
+
+    Private Sub RestoreOriginanlComponent()
+        Dim myFormatter As New SoapFormatter(Nothing, New StreamingContext(StreamingContextStates.File))
+        Dim objTemp As Object = Nothing
+
+        ' If the file is missing or cannot be opened, the outer Catch leaves quietly and the grid
+        ' object keeps its edited values.
+        Try
+            Dim myStream As New IO.FileStream(m_strFullPathName, IO.FileMode.Open)
+            Try
+                objTemp = myFormatter.Deserialize(myStream)
+            Catch ex As Exception
+                MessageBox.Show("Error " & ex.Message & "occurred opening the file.", "GearTraxSE - Component Open")
+                myStream.Close()
+                Exit Sub
+            End Try
+            myStream.Close()
+        Catch ex As Exception
+            Exit Sub
+        End Try
+
+        ' Redraws the grid before the values are copied back.
+        grdEditModels.Refresh()
+
+        ' Only Spur, Sprocket, BeltPulley, WormGearSet and Bevel have a copy routine. For GearBelt
+        ' and the spline types no values are copied back.
+        If objTemp IsNot Nothing Then
+            If TypeOf grdEditModels.SelectedObject Is Spur Then
+                DuplicateSpur(CType(objTemp, Spur), objChance)
+            ElseIf TypeOf grdEditModels.SelectedObject Is Sprocket Then
+                DuplicateSprocket(CType(objTemp, Sprocket), objChance)
+            ElseIf TypeOf grdEditModels.SelectedObject Is BeltPulley Then
+                DuplicateBeltPulley(CType(objTemp, BeltPulley), objChance)
+            ElseIf TypeOf grdEditModels.SelectedObject Is WormGearSet Then
+                DuplicateWormGearSet(CType(objTemp, WormGearSet), objChance)
+            ElseIf TypeOf grdEditModels.SelectedObject Is Bevel Then
+                DuplicateBevel(CType(objTemp, Bevel), objChance)
+            ElseIf TypeOf grdEditModels.SelectedObject Is GearBelt Then
+
+            ElseIf TypeOf grdEditModels.SelectedObject Is SplineExternal Then
+
+            ElseIf TypeOf grdEditModels.SelectedObject Is SplineInternal Then
+
+            End If
+        End If
+
+        ' Redraws the main picture so it shows the restored values.
+        My.Forms.frmGearTrax.picScreen.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' The values are copied into the existing sOut instead of replacing it, so every holder of
+    ''' that reference sees the restored values. Hub values are copied for both sides, index 1 and
+    ''' index 2.
+    ''' </summary>
+    Public Sub DuplicateBevel(ByVal sIn As Bevel, ByRef sOut As Bevel)
+        With sIn
+            sOut.AGMA_Class = .AGMA_Class
+            sOut.dblAddendumCoef = .dblAddendumCoef
+            sOut.dblAddModCoef = .dblAddModCoef
+            sOut.dblBackAngle = .dblBackAngle
+            sOut.dblBacklash = .dblBacklash
+            sOut.dblClearanceCoef = .dblClearanceCoef
+            sOut.dblFaceWidth = .dblFaceWidth
+            sOut.dblFilletCoef = .dblFilletCoef
+            sOut.dblDiametralPitch = .dblDiametralPitch
+            sOut.dblFilletRadius = .dblFilletRadius
+            sOut.dblKFactor = .dblKFactor
+            sOut.dblPressureAngle = .dblPressureAngle
+            sOut.dblSpiralAngle = .dblSpiralAngle
+            sOut.dblToothThickness = .dblToothThickness
+            sOut.dblWeb = .dblWeb
+            sOut.intNumberOfTeeth = .intNumberOfTeeth
+            sOut.Manufacturing_Method = .Manufacturing_Method
+            sOut.strName = .strName
+        End With
+
+        sOut.Keyway_Position = sIn.Keyway_Position
+        sOut.sngX = sIn.sngX
+        sOut.sngY = sIn.sngY
+        sOut.sngZ = sIn.sngZ
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut.dblHubProjectionSide(1) = sIn.dblHubProjectionSide(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut.dblHubProjectionSide(2) = sIn.dblHubProjectionSide(2)
+        sOut.Keyway = sIn.Keyway
+    End Sub
+
+    Public Sub DuplicateWormGearSet(ByVal sIn As WormGearSet, ByRef sOut As WormGearSet)
+        With sIn
+            sOut.dblDiametralPitch = .dblDiametralPitch
+            sOut.dblBoreChamfer = .dblBoreChamfer
+            sOut.dblFilletRadius = .dblFilletRadius
+            sOut.dblGearFaceWidth = .dblGearFaceWidth
+            sOut.dblGearLead = .dblGearLead
+            sOut.Gear_Standard = .Gear_Standard
+            sOut.intNumberOfTeeth = .intNumberOfTeeth
+            sOut.intThreads = .intThreads
+            sOut.Direction_Gear = .Direction_Gear
+            sOut.dblWormBore = .dblWormBore
+            sOut.dblWormBoreChamfer = .dblWormBoreChamfer
+            sOut.dblWormLength = .dblWormLength
+            sOut.dblWormPitchDiameter = .dblWormPitchDiameter
+            sOut.Diametral_Pitch = .Diametral_Pitch
+            sOut.Keyway_Position = .Keyway_Position
+            sOut.Keyway_Worm = .Keyway_Worm
+            sOut.strName = .strName
+            sOut.Part_Color = .Part_Color
+        End With
+
+        ' Both entries, 0 and 1, are copied.
+        sOut.dblInvoluteTrochoidRadius(1) = sIn.dblInvoluteTrochoidRadius(1)
+        sOut.dblInvoluteTrochoidRadius(0) = sIn.dblInvoluteTrochoidRadius(0)
+        sOut.Keyway_Position = sIn.Keyway_Position
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+    End Sub
+
+    ''' <summary>
+    ''' Hub values are copied for both sides, index 1 and index 2.
+    ''' </summary>
+    Public Sub DuplicateSprocket(ByVal sIn As Sprocket, ByRef sOut As Sprocket)
+        sOut.Chain_Number = sIn.Chain_Number
+        sOut.Chain_Pitch = sIn.Chain_Pitch
+        sOut.Chain_Series = sIn.Chain_Series
+        sOut.dblRollerDiameter = sIn.dblRollerDiameter
+        sOut.dblSprocketThickness = sIn.dblSprocketThickness
+        sOut.Double_Pitch_Single_Duty = sIn.Double_Pitch_Single_Duty
+        sOut.intNumberOfStrands = sIn.intNumberOfStrands
+        sOut.intNumberofTeeth = sIn.intNumberofTeeth
+        sOut.intSeries = sIn.intSeries
+        sOut.strName = sIn.strName
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+        sOut.Keyway_Position = sIn.Keyway_Position
+    End Sub
+
+    ''' <summary>
+    ''' Hub values are copied for both sides, index 1 and index 2.
+    ''' </summary>
+    Public Sub DuplicateBeltPulley(ByVal sIn As BeltPulley, ByRef sOut As BeltPulley)
+        sOut.Belt_Section = sIn.Belt_Section
+        sOut.dblPitchDiameter = sIn.dblPitchDiameter
+        sOut.Deep_Groove = sIn.Deep_Groove
+        sOut.intNumberOfGrooves = sIn.intNumberOfGrooves
+        sOut.strName = sIn.strName
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+        sOut.Keyway_Position = sIn.Keyway_Position
+    End Sub
+
+    Public Sub DuplicateSpur(ByVal sIn As Spur, ByRef sOut As Spur)
+        sOut.dblNormalPitch = sIn.dblNormalPitch
+        sOut.dblPitchDepthRack = sIn.dblPitchDepthRack
+        sOut.dblFaceWidth = sIn.dblFaceWidth
+        sOut.dblPinDiameter = sIn.dblPinDiameter
+        sOut.dblToppingAdjustment = sIn.dblToppingAdjustment
+        sOut.dblBacklash = sIn.dblBacklash
+        sOut.AGMA_Class = sIn.AGMA_Class
+        sOut.dblAddendumCoef = sIn.dblAddendumCoef
+        sOut.dblClearanceCoef = sIn.dblClearanceCoef
+        sOut.dblClearanceAdditional = sIn.dblClearanceAdditional
+        sOut.dblFilletCoef = sIn.dblFilletCoef
+        sOut.intNumberOfTeeth = sIn.intNumberOfTeeth
+        sOut.intPlanets = sIn.intPlanets
+        sOut.External_Internal_Rack = sIn.External_Internal_Rack
+        sOut.dblNormalPitch = sIn.dblNormalPitch
+        sOut.dblNormalPressureAngle = sIn.dblNormalPressureAngle
+        ' Both entries, 0 and 1, are copied.
+        sOut.dblInvoluteTrochoidRadius(1) = sIn.dblInvoluteTrochoidRadius(1)
+        sOut.dblInvoluteTrochoidRadius(0) = sIn.dblInvoluteTrochoidRadius(0)
+        sOut.dblHelicalAngle = sIn.dblHelicalAngle
+        sOut.Helix_Direction = sIn.Helix_Direction
+        sOut.Gear_Standard = sIn.Gear_Standard
+        sOut.dblAddModCoef = sIn.dblAddModCoef
+        sOut.dblAddendum = sIn.dblAddendum
+        sOut.dblDedendum = sIn.dblDedendum
+        sOut.dblFilletRadius = sIn.dblFilletRadius
+        sOut.dblToothThickness = sIn.dblToothThickness
+        sOut.Manufacturing_Method = sIn.Manufacturing_Method
+        sOut.Keyway_Position = sIn.Keyway_Position
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+    End Sub
+
+    ''' <summary>
+    ''' Every grid edit refreshes the grid, redraws the main picture and recalculates all
+    ''' components.
+    ''' </summary>
+    Private Sub grdEditModels_PropertyValueChanged(s As Object, e As PropertyValueChangedEventArgs) Handles grdEditModels.PropertyValueChanged
+        grdEditModels.Refresh()
+        My.Forms.frmGearTrax.picScreen.Refresh()
+        Default1.RecalculateALL()
+    End Sub
+
+    Private Sub dummy()
+
+    End Sub
+
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+        Me.Close()
+    End Sub
+
+    Private Sub StatusStrip1_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles StatusStrip1.ItemClicked
+
+    End Sub
+
+End Class
