@@ -251,7 +251,7 @@ Partial Module CadRoutines
             myBevel = objComponent
             ' The mate of a bevel is found in two ways. The shared pair objBevel01 and objBevel02
             ' is matched by identity. The edit copies are matched by the exact strName
-            ' "myBevelEdit01" or "myBevelEdit02" and take their mate from frmCadEditModelsGTX. A
+            ' "myBevelEdit01" or "myBevelEdit02" and take their mate from frmCadEditModels. A
             ' bevel that fits none of the four leaves myBevel2 as Nothing, and the first "mg" read
             ' below then fails, so a caller must pass one of these four.
             If myBevel Is objBevel01 Then
@@ -259,9 +259,9 @@ Partial Module CadRoutines
             ElseIf myBevel Is objBevel02 Then
                 myBevel2 = objBevel01
             ElseIf myBevel.strName = "myBevelEdit01" Then
-                myBevel2 = frmCadEditModelsGTX.myBevelEdit02
+                myBevel2 = frmCadEditModels.myBevelEdit02
             ElseIf myBevel.strName = "myBevelEdit02" Then
-                myBevel2 = frmCadEditModelsGTX.myBevelEdit01
+                myBevel2 = frmCadEditModels.myBevelEdit01
             End If
 
             ' Only Bevel writes this ProductType; the "mg" values in this branch come from

@@ -3,6 +3,9 @@ Imports System.Runtime.Serialization.Formatters.Soap
 
 Public Class frmCadEditModels
     Protected m_strConfigInternalIDs() As String
+    ''' <summary>The bevel pair being edited, named so ProcessCustomProperty finds each one's mate.</summary>
+    Public myBevelEdit01 As Bevel
+    Public myBevelEdit02 As Bevel
     ''' <summary>
     ''' RestoreOriginanlComponent copies the saved settings into this object.
     ''' </summary>
@@ -549,6 +552,9 @@ Public Class frmCadEditModels
         myPoint.Y = (5 + DefaultGTX.objGearTeq.Location.Y)
 
         Me.Location = myPoint
+        objChance = Default1.objActiveComponent
+        grdEditModels.SelectedObject = objChance
+        MakeDuplicate(objChance)
         UpdateAllConfigList()
     End Sub
     Private Sub UpdateAllConfigList()
@@ -575,12 +581,11 @@ Public Class frmCadEditModels
 
     ''' <summary>
     ''' Order matters here: RestoreOriginanlComponent picks its copy routine from the type of
-    ''' SelectedObject, and after this line SelectedObject is Nothing, so none of its type branches
-    ''' match.
+    ''' SelectedObject, so the grid is reset to the restored component only after it.
     ''' </summary>
     Private Sub btnReload_Click(sender As Object, e As EventArgs) Handles btnReload.Click
-        grdEditModels.SelectedObject = Nothing
         RestoreOriginanlComponent()
+        grdEditModels.SelectedObject = objChance
         UpdateAllConfigList()
     End Sub
 
@@ -619,6 +624,7 @@ Public Class frmCadEditModels
             Dim strMsg As String = ""
             Dim strTemp As String
             Dim objCad As SolidEdgeFramework.Application = CType(CadRoutines.GetCAD(), SolidEdgeFramework.Application)
+            objCadPart = objCad.ActiveDocument
 
             ' The configuration name becomes the suffix of each feature name. For example,
             ' "Default" gives "SketchRevolveDefault" and "PatternDefault". With no selection the
@@ -732,7 +738,7 @@ Public Class frmCadEditModels
         Return ""
     End Function
 
-    Private Sub btnRefresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles Button1.Click
         My.Forms.frmGearTrax.picScreen.Refresh()
     End Sub
 

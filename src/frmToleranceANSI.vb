@@ -165,7 +165,7 @@ Public Class frmToleranceANSI
         txtProfileFormTolerance.Text = mySpur.Profile_Form_Tolerance
         txtHelixFormTolerance.Text = mySpur.Helix_Form_Tolerance
         txtHelixSlopeTolerance.Text = mySpur.Helix_Slope_Tolerance
-        txtHelixToleranceTotal.Text = mySpur.Helix_Slope_Tolerance
+        txtHelixToleranceTotal.Text = mySpur.Helix_Tolerance_Total
         txtPitchVariation.Text = mySpur.Pitch_Variation
         txtProfile.Text = mySpur.Profile
         txtProfileSlopeTolerance.Text = mySpur.Profile_Slope_Tolerance
@@ -240,11 +240,17 @@ Public Class frmToleranceANSI
         Dim dc2 As IntPtr = memoryGraphic.GetHdc
 
         ' Transfer Graphic. Cropped
-        GDI32.BitBlt(dc2, 0, 0, Me.Width, Me.Height, dc1, -3, -21, GDI32.SRCCOPY)
+        Dim blnCopied As Boolean
+        Try
+            blnCopied = GDI32.BitBlt(dc2, 0, 0, Me.Width, Me.Height, dc1, -3, -21, GDI32.SRCCOPY)
+        Catch ex As Exception
+        End Try
 
         'Release the device context
         frmGraphic.ReleaseHdc(dc1)
         memoryGraphic.ReleaseHdc(dc2)
+        ' Where gdi32 cannot copy the screen (Mono on Linux), the form draws itself into the image.
+        If Not blnCopied Then Me.DrawToBitmap(m_Image, New Rectangle(0, 0, Me.Width, Me.Height))
 
     End Sub
 
