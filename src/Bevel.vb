@@ -168,7 +168,9 @@ Public Class Bevel
             Return m_Method
         End Get
         Set(ByVal value As ManufacturingMethod)
-            m_Method = value
+            For Each g As Bevel In Pair()
+                g.m_Method = value
+            Next
         End Set
     End Property
     Public Property Diametral_Pitch As Double
@@ -521,13 +523,15 @@ Public Class Bevel
     ''' cone, front cone to the rim's toe, front face. Each tooth space section is the space of the
     ''' back-cone (Tredgold) spur gear, radius A·tan γ, on the plane normal to the pitch cone at cone
     ''' distance A, turned about the axis by the spiral. The cut is a loft through these sections, 2 for
-    ''' straight teeth and 5 for curved or crowned ones: carried along the rays from the apex onto
-    ''' planes parallel to Front (SketchLoftTooth, dblXc = y of the plane; the Front sketch (x, y) and
-    ''' the axis form a right-handed frame), or, when the top of the cut leans within 5° of the plane of
-    ''' rotation, left on the normal planes (Sweep), each given by three points (x, y, axial y): the pitch
-    ''' point, one along the pitch circle (the sketch's x) and one outward along the back cone (the
-    ''' sketch's y); Sweep(0..2) then hold the space's centre line on the pitch cone, at the root and at
-    ''' the top of the cut, 8 points each. The cut is patterned around the axis, then hubs and bore follow.
+    ''' straight teeth and 5 for curved or crowned ones. The points are (x, y, z), right-handed, z the
+    ''' Top sketch's y, as CreatePlaneBy3Points reads them (CAD x, −CAD z, CAD y). The sections are carried
+    ''' along the rays from the apex onto planes parallel to Front (SketchLoftTooth): Front's normal
+    ''' points to −z, so dblXc = −z of the plane, and Front's sketch (x, y) is (x, −y). When the top of the
+    ''' cut leans within 5° of the plane of rotation they stay on the normal planes (Sweep), each given by
+    ''' three points: the pitch point, one along the pitch circle (the sketch's x) and one outward along
+    ''' the back cone (the sketch's y); Sweep(0..2) then hold the space's centre line on the pitch cone,
+    ''' at the root and at the top of the cut, 8 points each. The cut is patterned around the axis, then
+    ''' hubs and bore follow.
     ''' </summary>
     Public Function PartCAD(ByVal myAP As AssyPosition, Optional ByVal blnFlag As Boolean = False) As PartFeaturesALL
         Dim sk As New PartFeaturesALL, q As BevelGeo = Geo()
@@ -580,7 +584,7 @@ Public Class Bevel
                     For c As Integer = 0 To 2
                         V(c) = f(0, c) + X(j) * f(1, c) + Y(j) * f(2, c)
                     Next
-                    X(j) = V(0) * zk / (Y0 - V(2)) : Y(j) = V(1) * zk / (Y0 - V(2))
+                    X(j) = V(0) * zk / (Y0 - V(2)) : Y(j) = -V(1) * zk / (Y0 - V(2))
                 Next
             End If
             Dim sc As New SketchCI
@@ -591,8 +595,8 @@ Public Class Bevel
             Next
             If blnLoft Then
                 sk.SketchLoftTooth.Sketch(k) = sc
-                sk.SketchLoftTooth.dblXc(k) = Y0 - zk
-                sk.SketchLoftTooth.blnPlaneDirection(k) = Y0 > zk
+                sk.SketchLoftTooth.dblXc(k) = zk - Y0
+                sk.SketchLoftTooth.blnPlaneDirection(k) = zk > Y0
             Else
                 For i As Integer = 0 To 2
                     For c As Integer = 0 To 2

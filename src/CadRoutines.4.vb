@@ -207,9 +207,9 @@ Partial Module CadRoutines
 
         'Get the ActiveDocument.
         Try
-            ' This attaches to a running Solid Edge instance. The plane goes into that instance's
-            ' active document, not into objCadPart.
-            MyNewAP = GetObject(, "SolidEdge.Application")
+            ' This attaches to the running Solid Edge instance through GetCAD. The plane goes into
+            ' that instance's active document, not into objCadPart.
+            MyNewAP = GetCAD()
         Catch ex As Exception
             Err.Clear()
         End Try

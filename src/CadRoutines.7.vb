@@ -33,9 +33,8 @@ Partial Module CadRoutines
         'Test mates between faces
 
         Dim objApp As SolidEdgeFramework.Application
-        ' GetObject with an empty path attaches to an already running instance and throws if none
-        ' is running.
-        objApp = GetObject(, "SolidEdge.Application")
+        ' GetCAD attaches to the running instance, or starts one.
+        objApp = GetCAD()
 
         ' The argument value is replaced here, so the relation always goes into whatever document
         ' is active in the running Solid Edge session.

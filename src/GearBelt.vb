@@ -146,9 +146,9 @@ Public Class GearBelt
             .Name = "ToothCut"
             .IsCut = True
             .SketchCI.SketchName = "SketchTooth"
-            ' Depth1 runs toward side 1, Depth2 toward side 2.
-            .Depth1 = yB
-            .Depth2 = -yA
+            ' Depth1 runs along the Front plane's normal, toward side 2 (-y); Depth2 toward side 1.
+            .Depth1 = -yA
+            .Depth2 = yB
             .intSideSE = 2
             With .SketchCI
                 If T(2) = 0 Then
