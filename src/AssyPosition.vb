@@ -14,8 +14,6 @@ Public Class AssyPosition
     Public dblZ As Double
     Public sngMateCompensateAngle As Single
     Public dblSpurShaftAngle As Double
-    ''' <summary>The operating centre distance less the standard one (gear mates).</summary>
-    Public Center_Distance_Extension As Double
     Private m_MateType As MateType = MateType.None
 
     Public Property Mate_Type As MateType
@@ -51,6 +49,24 @@ Public Class AssyPosition
                 Return Math.Abs(g1.Diameter_Pitch - g2.Diameter_Pitch) / 2
             End If
             Return (g1.Diameter_Pitch + g2.Diameter_Pitch) / 2
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The operating centre distance less the standard one: the pair's addendum modifications set the working
+    ''' pressure angle, inv aw = inv at + 2 tan an (x2 +- x1) / (z2 +- z1), and aw = a cos at / cos aw.
+    ''' </summary>
+    Public ReadOnly Property Center_Distance_Extension As Double
+        Get
+            Dim a As Double = dblCenterDistanceStandard
+            If a = 0 Then Return 0
+            Dim g1 As Spur = objComponent, g2 As Spur = objComponentParent
+            If g1.External_Internal_Rack = Spur.ExternalInternalRack.Internal Then g1 = objComponentParent : g2 = objComponent
+            Dim k As Integer = If(g2.External_Internal_Rack = Spur.ExternalInternalRack.Internal, -1, 1)
+            Dim at As Double = g1.Pressure_Angle * Deg2Rad
+            Dim dblInvW As Double = Inv(at) + 2 * Math.Tan(g1.Pressure_Angle_Normal * Deg2Rad) *
+                (g2.Addendum_Modification_Coefficient + k * g1.Addendum_Modification_Coefficient) / (g2.intNumberOfTeeth + k * g1.intNumberOfTeeth)
+            Return a * Math.Cos(at) / Math.Cos(InvInverse(dblInvW)) - a
         End Get
     End Property
 

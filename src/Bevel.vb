@@ -346,7 +346,7 @@ Public Class Bevel
             Dim gP As Double = If(q.pinion, q.gam, q.gamM), gG As Double = S - gP
             Dim Np As Double = Min(N, Nm), Ng As Double = Max(N, Nm)
             Dim m90 As Double = If(Cos(gG) > 0.000001, Sqrt(Ng * Cos(gP) / (Np * Cos(gG))), 1000000.0)
-            Dim aG As Double = q.hk * (0.27 + 0.23 / m90 ^ 2)
+            Dim aG As Double = If(m_Type = BevelType.Spiral, (0.46 + 0.39 / m90 ^ 2) * mU, q.hk * (0.27 + 0.23 / m90 ^ 2))
             q.a = If(q.pinion, q.hk - aG, aG)
         End If
         Dim am As Double = q.hk - q.a

@@ -1241,8 +1241,10 @@ Public Class Spur
             Dim r As Double = rO + (rS - rO) * i / n, xy() As Double = Pt(r, FlankAngle(r))
             p(i, 0) = xy(0) : p(i, 1) = xy(1) : q(i, 0) = -xy(0) : q(i, 1) = xy(1)
         Next
-        sc.Add(New BSplineCI(p))
-        sc.Add(New BSplineCI(q))
+        For i As Integer = 1 To n
+            sc.Add(New LineCI(p(i - 1, 0), p(i - 1, 1), p(i, 0), p(i, 1)))
+            sc.Add(New LineCI(q(i - 1, 0), q(i - 1, 1), q(i, 0), q(i, 1)))
+        Next
         Dim ths As Double = FlankAngle(rS), sd As Double = Math.Sin(PiOver2 - ths)
         Dim f As Double = Math.Max(0, Math.Min(Rho, Math.Min(rt * sd / (1 - g * sd), g * (rS * rS - rt * rt) / (2 * rt))))
         Dim rc As Double = rt + g * f, thc As Double = ths + Math.Asin(f / rc)
@@ -1271,8 +1273,8 @@ Public Class Spur
     End Sub
 
     ''' <summary>
-    ''' The gear blank (a disc of the major diameter, a ring of the blank OD for an internal gear, a bar for a rack)
-    ''' extruded to both sides of the Front plane, one tooth space cut through it (by a helix for a helical gear, on a
+    ''' The gear blank (a disc of the major diameter or a ring of the blank OD for an internal gear, revolved; a bar
+    ''' for a rack, extruded to both sides of the Front plane), one tooth space cut through it (by a helix for a helical gear, on a
     ''' plane at the helix angle for a helical rack), patterned round the axis or along the rack, then hubs and bore.
     ''' </summary>
     Public Function PartCAD(ByVal myAP As AssyPosition, Optional ByVal blnFlag As Boolean = False) As PartFeaturesALL
@@ -1280,19 +1282,26 @@ Public Class Spur
         Dim blnHelix As Boolean = Math.Round(dblHelicalAngle, 4) <> 0, L As Double = z * dblCirclePitch
         Dim sc As New SketchCI
         sk.PartName = strName
-        With sk.SketchExtrudeBase
-            .Name = "GearBlank" : .SketchCI.SketchName = "SketchBase" : .Depth1 = fw / 2 : .Depth2 = fw / 2 : .intSideSE = 2
-            If IsRack Then
+        If IsRack Then
+            With sk.SketchExtrudeBase
+                .Name = "GearBlank" : .SketchCI.SketchName = "SketchBase" : .Depth1 = fw / 2 : .Depth2 = fw / 2 : .intSideSE = 2
                 Dim y0 As Double = -Rack_Pitch_Line_Depth, y1 As Double = Ha
                 .SketchCI.Add(New LineCI(0, y0, L, y0))
                 .SketchCI.Add(New LineCI(L, y0, L, y1))
                 .SketchCI.Add(New LineCI(L, y1, 0, y1))
                 .SketchCI.Add(New LineCI(0, y1, 0, y0))
-            Else
-                .SketchCI.Add(New CircleCI(0, 0, If(IsInternal, Blank_OD_of_Internal_Gear / 2, Ra)))
-                If IsInternal Then .SketchCI.Add(New CircleCI(0, 0, Ra))
-            End If
-        End With
+            End With
+        Else
+            ' The blank is revolved (a disc, or a ring for an internal gear), so its cylinder takes the gear mates.
+            With sk.SketchRevolveBase
+                .Name = "GearBlank" : .SketchCI.SketchName = "SketchBase" : .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
+                Dim r0 As Double = If(IsInternal, Ra, 0), r1 As Double = If(IsInternal, Blank_OD_of_Internal_Gear / 2, Ra)
+                .SketchCI.Add(New LineCI(r0, -fw / 2, r1, -fw / 2))
+                .SketchCI.Add(New LineCI(r1, -fw / 2, r1, fw / 2))
+                .SketchCI.Add(New LineCI(r1, fw / 2, r0, fw / 2))
+                .SketchCI.Add(New LineCI(r0, fw / 2, r0, -fw / 2))
+            End With
+        End If
         With sk.AuxiliarySketch.SketchCI
             .SketchName = "AuxiliarySketch" & strName
             .Add(If(IsRack, CObj(New LineCI(0, 0, L, 0)), New ArcByCSECI(0, 0, D / 2, 0, -D / 2, 0, 1)))

@@ -21,12 +21,10 @@ Namespace SolidEdgeAssembly
 
     Public Class AssemblyDocument
         Inherits SolidEdgeDocument
-        Private ReadOnly m_Occurrences As Occurrences
-        Private ReadOnly m_Relations As New Relations3d
 
         Friend Sub New(app As SolidEdgeFramework.Application, template As String)
             MyBase.New(app, template)
-            m_Occurrences = New Occurrences With {.Doc = Me}
+            Occurrences = New Occurrences With {.Doc = Me}
         End Sub
 
         Friend Overrides ReadOnly Property Extension As String
@@ -36,16 +34,8 @@ Namespace SolidEdgeAssembly
         End Property
 
         Public ReadOnly Property Occurrences As Occurrences
-            Get
-                Return m_Occurrences
-            End Get
-        End Property
 
-        Public ReadOnly Property Relations3d As Relations3d
-            Get
-                Return m_Relations
-            End Get
-        End Property
+        Public ReadOnly Property Relations3d As New Relations3d
 
         ''' <summary>Entity (a plane, axis or face of a part) as seen through Occurrence, for a relation.</summary>
         Public Function CreateReference(Occurrence As Object, Entity As Object) As Reference
@@ -54,12 +44,12 @@ Namespace SolidEdgeAssembly
         End Function
 
         Friend Overrides Sub Describe(lines As List(Of String))
-            For Each o As Occurrence In m_Occurrences.L
+            For Each o As Occurrence In Occurrences.L
                 lines.Add("Occurrence " & o.Number & " " & Listing.Q(o.Name) & " file=" & Listing.Q(o.OccurrenceFileName) & " origin=" & Vec.Text(o.T) &
                           " x=" & Vec.Text(o.Axes(0)) & " y=" & Vec.Text(o.Axes(1)) & " z=" & Vec.Text(o.Axes(2)))
             Next
-            For i As Integer = 0 To m_Relations.L.Count - 1
-                Dim r = m_Relations.L(i)
+            For i As Integer = 0 To Relations3d.L.Count - 1
+                Dim r = Relations3d.L(i)
                 lines.Add("Relation3d " & (i + 1) & " " & r.Kind & " " & String.Join(", ", r.Parts.Select(Function(p) Listing.Label(p))) & r.Params)
             Next
         End Sub

@@ -15,13 +15,10 @@ Namespace SolidEdgeDraft
 
     Public Class DraftDocument
         Inherits SolidEdgeDocument
-        Private ReadOnly m_Sheet As New Sheet
-        Private ReadOnly m_Tables As New Tables
-        Private ReadOnly m_Links As ModelLinks
 
         Friend Sub New(app As SolidEdgeFramework.Application, template As String)
             MyBase.New(app, template)
-            m_Links = New ModelLinks With {.App = app}
+            ModelLinks = New ModelLinks With {.App = app}
         End Sub
 
         Friend Overrides ReadOnly Property Extension As String
@@ -30,57 +27,39 @@ Namespace SolidEdgeDraft
             End Get
         End Property
 
-        Public ReadOnly Property ActiveSheet As Sheet
-            Get
-                Return m_Sheet
-            End Get
-        End Property
-
-        Public ReadOnly Property Tables As Tables
-            Get
-                Return m_Tables
-            End Get
-        End Property
+        Public ReadOnly Property ActiveSheet As New Sheet
+        Public ReadOnly Property Tables As New Tables
 
         ''' <summary>The model files the drawing shows; ModelLinks.Add(file) links one.</summary>
         Public ReadOnly Property ModelLinks As ModelLinks
-            Get
-                Return m_Links
-            End Get
-        End Property
 
         Friend Overrides Sub Describe(lines As List(Of String))
-            For i As Integer = 1 To m_Links.Count
-                lines.Add("ModelLink " & i & " file=" & Listing.Q(m_Links.Item(i).FileName))
+            For i As Integer = 1 To ModelLinks.Count
+                lines.Add("ModelLink " & i & " file=" & Listing.Q(ModelLinks.Item(i).FileName))
             Next
-            lines.Add("Sheet " & Listing.Q(m_Sheet.Name))
-            For i As Integer = 1 To m_Sheet.TextBoxes.Count
-                Dim t As TextBox = m_Sheet.TextBoxes.Item(i)
+            lines.Add("Sheet " & Listing.Q(ActiveSheet.Name))
+            For i As Integer = 1 To ActiveSheet.TextBoxes.Count
+                Dim t As TextBox = ActiveSheet.TextBoxes.Item(i)
                 lines.Add("TextBox " & i & " " & Listing.P(t.Corners(0), t.Corners(1), t.Corners(2)) & " - " & Listing.P(t.Corners(3), t.Corners(4), t.Corners(5)) &
                           " border=" & t.BorderType.ToString() & " offset=" & Listing.F(t.BorderOffset))
                 For Each s In Split(Replace(t.Text, vbCrLf, vbCr), vbCr)
                     lines.Add("  | " & s)
                 Next
             Next
-            For i As Integer = 1 To m_Tables.Count
-                m_Tables.Item(i).Describe(i, lines)
+            For i As Integer = 1 To Tables.Count
+                Tables.Item(i).Describe(i, lines)
             Next
         End Sub
     End Class
 
     Public Class Sheet
-        Private ReadOnly m_TextBoxes As New TextBoxes
-        Public ReadOnly Property Name As String = "Sheet1"
-        Public ReadOnly Property TextBoxes As TextBoxes
-            Get
-                Return m_TextBoxes
-            End Get
-        End Property
+        Friend ReadOnly Name As String = "Sheet1"
+        Public ReadOnly Property TextBoxes As New TextBoxes
     End Class
 
     Public Class ModelLink
         Friend App As SolidEdgeFramework.Application
-        Public Property FileName As String
+        Friend FileName As String
         ''' <summary>The document saved under FileName in this session (else an empty one).</summary>
         Public ReadOnly Property ModelDocument As Object
             Get
@@ -105,33 +84,18 @@ Namespace SolidEdgeDraft
     End Class
 
     Public Class Table
-        Private ReadOnly m_Columns As New TableColumns
-        Private ReadOnly m_Rows As New TableRows
-        Private ReadOnly m_Titles As New TableTitles
         Private ReadOnly m_Cells As New Dictionary(Of String, TableCell)
         Private m_Origin As Double() = {0, 0}
 
-        Public ReadOnly Property Columns As TableColumns
-            Get
-                Return m_Columns
-            End Get
-        End Property
-        Public ReadOnly Property Rows As TableRows
-            Get
-                Return m_Rows
-            End Get
-        End Property
-        Public ReadOnly Property Titles As TableTitles
-            Get
-                Return m_Titles
-            End Get
-        End Property
+        Public ReadOnly Property Columns As New TableColumns
+        Public ReadOnly Property Rows As New TableRows
+        Public ReadOnly Property Titles As New TableTitles
         Public Property ShowColumnHeader As Boolean
         Public Property Margin As Double
 
         ''' <summary>The cell at 1-based Row and Column.</summary>
         Public Function Cell(Row As Integer, Column As Integer) As TableCell
-            If Row < 1 OrElse Row > m_Rows.Count OrElse Column < 1 OrElse Column > m_Columns.Count Then Throw New ArgumentOutOfRangeException("Row", "No cell " & Row & ", " & Column & ".")
+            If Row < 1 OrElse Row > Rows.Count OrElse Column < 1 OrElse Column > Columns.Count Then Throw New ArgumentOutOfRangeException("Row", "No cell " & Row & ", " & Column & ".")
             Dim k As String = Row & "," & Column
             If Not m_Cells.ContainsKey(k) Then m_Cells(k) = New TableCell
             Return m_Cells(k)
@@ -143,16 +107,16 @@ Namespace SolidEdgeDraft
 
         Friend Sub Describe(n As Integer, lines As List(Of String))
             lines.Add("Table " & n & " origin=" & Listing.P(m_Origin) & " margin=" & Listing.F(Margin) & " columnheader=" & ShowColumnHeader &
-                      " columns=" & m_Columns.Count & " rows=" & m_Rows.Count)
-            For Each t As TableTitle In m_Titles.L
+                      " columns=" & Columns.Count & " rows=" & Rows.Count)
+            For Each t As TableTitle In Titles.L
                 lines.Add("  Title " & Listing.Q(t.Value) & " " & t.Position.ToString())
             Next
-            For c As Integer = 1 To m_Columns.Count
-                lines.Add("  Column " & c & " header=" & Listing.Q(m_Columns.Item(c).Header) & " align=" & m_Columns.Item(c).DataAlignment.ToString())
+            For c As Integer = 1 To Columns.Count
+                lines.Add("  Column " & c & " header=" & Listing.Q(Columns.Item(c).Header) & " align=" & Columns.Item(c).DataAlignment.ToString())
             Next
-            For r As Integer = 1 To m_Rows.Count
+            For r As Integer = 1 To Rows.Count
                 Dim cells As New List(Of String)
-                For c As Integer = 1 To m_Columns.Count
+                For c As Integer = 1 To Columns.Count
                     Dim v As TableCell = Nothing
                     cells.Add(If(m_Cells.TryGetValue(r & "," & c, v), Listing.Text(v.Value), ""))
                 Next

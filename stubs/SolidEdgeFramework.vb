@@ -9,12 +9,11 @@ Namespace SolidEdgeFramework
     ''' <summary>The CAD application. CreateObject("SolidEdge.Application") makes one.</summary>
     <System.Runtime.InteropServices.ProgId("SolidEdge.Application")>
     Public Class Application
-        Private ReadOnly m_Documents As Documents
         ''' <summary>Every document saved or opened by file name, by its path with forward slashes.</summary>
         Friend ReadOnly Files As New Dictionary(Of String, SolidEdgeDocument)(StringComparer.OrdinalIgnoreCase)
 
         Public Sub New()
-            m_Documents = New Documents(Me)
+            Documents = New Documents(Me)
         End Sub
 
         ''' <summary>The release number, read by GetCAD as Val(Left(Version, 3)).</summary>
@@ -27,15 +26,11 @@ Namespace SolidEdgeFramework
         Public Property Visible As Boolean
 
         Public ReadOnly Property Documents As Documents
-            Get
-                Return m_Documents
-            End Get
-        End Property
 
         ''' <summary>The document made last by Documents.Add, or Nothing.</summary>
         Public ReadOnly Property ActiveDocument As Object
             Get
-                Return m_Documents.Active
+                Return Documents.Active
             End Get
         End Property
 
@@ -86,10 +81,7 @@ Namespace SolidEdgeFramework
         Friend ReadOnly App As Application
         Friend ReadOnly Template As String
         Friend m_Name As String = ""
-        Friend m_FullName As String = ""
         Friend m_ActiveSketch As Object
-        Private ReadOnly m_Units As New UnitsOfMeasure
-        Private ReadOnly m_Properties As New PropertySets
 
         Friend Sub New(app As Application, template As String)
             Me.App = app
@@ -107,35 +99,12 @@ Namespace SolidEdgeFramework
         Friend MustOverride Sub Describe(lines As List(Of String))
 
         Friend Sub SetFile(p As String)
-            m_FullName = p
             m_Name = System.IO.Path.GetFileName(p)
         End Sub
 
-        Public ReadOnly Property Name As String
-            Get
-                Return m_Name
-            End Get
-        End Property
-
-        ''' <summary>The path it was last saved to (forward slashes), or its name before that.</summary>
-        Public ReadOnly Property FullName As String
-            Get
-                Return If(m_FullName = "", m_Name, m_FullName)
-            End Get
-        End Property
-
-        Public ReadOnly Property UnitsOfMeasure As UnitsOfMeasure
-            Get
-                Return m_Units
-            End Get
-        End Property
-
+        Public ReadOnly Property UnitsOfMeasure As New UnitsOfMeasure
         ''' <summary>The property sets by name: Properties("Custom").</summary>
-        Public ReadOnly Property Properties As PropertySets
-            Get
-                Return m_Properties
-            End Get
-        End Property
+        Public ReadOnly Property Properties As New PropertySets
 
         ''' <summary>The sketch drawn last in this document, or Nothing.</summary>
         Public ReadOnly Property ActiveSketch As Object
@@ -152,12 +121,12 @@ Namespace SolidEdgeFramework
             SetFile(p)
             Dim lines As New List(Of String)
             lines.Add(Kind & " " & Listing.Q(m_Name) & If(Template = "", "", " template=" & Listing.Q(Template)))
-            For i As Integer = 1 To m_Units.Count
-                Dim u As UnitOfMeasure = m_Units.Item(i)
+            For i As Integer = 1 To UnitsOfMeasure.Count
+                Dim u As UnitOfMeasure = UnitsOfMeasure.Item(i)
                 lines.Add("UnitOfMeasure " & i & " " & u.m_Type & " Units=" & u.Units & " Precision=" & u.Precision)
             Next
             Describe(lines)
-            For Each s As PropertySet In m_Properties.List
+            For Each s As PropertySet In Properties.List
                 lines.Add("Properties " & Listing.Q(s.m_Name) & " (" & s.Count & ")")
                 For Each pr As [Property] In s.List
                     lines.Add(pr.Name & " = " & Listing.Text(pr.Value))
@@ -186,7 +155,6 @@ Namespace SolidEdgeFramework
     End Class
 
     Public Class PropertySets
-        Implements IEnumerable
         Friend ReadOnly List As New List(Of PropertySet)
 
         ''' <summary>The set named Index (made when first asked for), or the set at that 1-based number.</summary>
@@ -202,20 +170,9 @@ Namespace SolidEdgeFramework
                 Return List(CInt(Index) - 1)
             End Get
         End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     Public Class PropertySet
-        Implements IEnumerable
         Friend ReadOnly m_Name As String
         Friend ReadOnly List As New List(Of [Property])
 
@@ -250,10 +207,6 @@ Namespace SolidEdgeFramework
                 Return List.Count
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     Public Class [Property]
@@ -326,7 +279,7 @@ Namespace SolidEdgeFramework
             If o Is Nothing Then Return "Nothing"
             If TypeOf o Is String Then Return CStr(o)
             If TypeOf o Is Double OrElse TypeOf o Is Single OrElse TypeOf o Is Decimal Then Return F(CDbl(o))
-            If TypeOf o Is [Enum] Then Return o.ToString()
+            If TypeOf o Is IConvertible Then Return Convert.ToString(o, CultureInfo.InvariantCulture)
             If TypeOf o Is IEnumerable Then Return "[" & String.Join(", ", Items(o).Select(Function(x) Text(x))) & "]"
             Return Label(o)
         End Function

@@ -16,13 +16,8 @@ Namespace SolidEdgeFrameworkSupport
     Public MustInherit Class Geometry2d
         Friend Prof As SolidEdgePart.Profile
         Friend Number As Integer
-        Private ReadOnly m_Style As New GeometryStyle2d
 
-        Public ReadOnly Property Style As GeometryStyle2d
-            Get
-                Return m_Style
-            End Get
-        End Property
+        Public ReadOnly Property Style As New GeometryStyle2d
 
         ''' <summary>Start and end point (x, y); none for a closed element.</summary>
         Friend MustOverride Function Ends() As List(Of Double())
@@ -41,7 +36,7 @@ Namespace SolidEdgeFrameworkSupport
         End Function
 
         Friend Function StyleText() As String
-            Return If(m_Style.DashName = "", "", " style=" & Listing.Q(m_Style.DashName))
+            Return If(Style.DashName = "", "", " style=" & Listing.Q(Style.DashName))
         End Function
     End Class
 

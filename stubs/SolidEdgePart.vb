@@ -45,19 +45,12 @@ Namespace SolidEdgePart
         ''' <summary>Planes, sketches, axes, coordinate systems, curves and features in the order made.</summary>
         Friend ReadOnly Items As New List(Of Object)
         Friend Sketched As Integer
-        Private ReadOnly m_RefPlanes As New RefPlanes With {.Doc = Me}
-        Private ReadOnly m_RefAxes As New RefAxes
-        Private ReadOnly m_ProfileSets As New ProfileSets With {.Doc = Me}
-        Private ReadOnly m_Sketches As New Sketches With {.Doc = Me}
-        Private ReadOnly m_Models As New Models With {.Doc = Me}
-        Private ReadOnly m_Constructions As New Constructions(Me)
-        Private ReadOnly m_CoordinateSystems As New CoordinateSystems With {.Doc = Me}
 
         Friend Sub New(app As SolidEdgeFramework.Application, template As String)
             MyBase.New(app, template)
-            m_RefPlanes.Put(New RefPlane With {.Name = "Top (XY)", .How = "base", .U = Vec.V(1, 0, 0), .W = Vec.V(0, 1, 0)})
-            m_RefPlanes.Put(New RefPlane With {.Name = "Right (YZ)", .How = "base", .U = Vec.V(0, 1, 0), .W = Vec.V(0, 0, 1)})
-            m_RefPlanes.Put(New RefPlane With {.Name = "Front (XZ)", .How = "base", .U = Vec.V(1, 0, 0), .W = Vec.V(0, 0, 1)})
+            RefPlanes.Put(New RefPlane With {.Name = "Top (XY)", .How = "base", .U = Vec.V(1, 0, 0), .W = Vec.V(0, 1, 0)})
+            RefPlanes.Put(New RefPlane With {.Name = "Right (YZ)", .How = "base", .U = Vec.V(0, 1, 0), .W = Vec.V(0, 0, 1)})
+            RefPlanes.Put(New RefPlane With {.Name = "Front (XZ)", .How = "base", .U = Vec.V(1, 0, 0), .W = Vec.V(0, 0, 1)})
         End Sub
 
         Friend Overrides ReadOnly Property Extension As String
@@ -67,55 +60,21 @@ Namespace SolidEdgePart
         End Property
 
         ''' <summary>1 Top (XY), 2 Right (YZ), 3 Front (XZ), then the planes made, in order.</summary>
-        Public ReadOnly Property RefPlanes As RefPlanes
-            Get
-                Return m_RefPlanes
-            End Get
-        End Property
-
+        Public ReadOnly Property RefPlanes As New RefPlanes With {.Doc = Me}
         ''' <summary>The axes of revolution set in sketches, in order.</summary>
-        Public ReadOnly Property RefAxes As RefAxes
-            Get
-                Return m_RefAxes
-            End Get
-        End Property
-
-        Public ReadOnly Property ProfileSets As ProfileSets
-            Get
-                Return m_ProfileSets
-            End Get
-        End Property
-
-        Public ReadOnly Property Sketches As Sketches
-            Get
-                Return m_Sketches
-            End Get
-        End Property
-
+        Public ReadOnly Property RefAxes As New RefAxes
+        Public ReadOnly Property ProfileSets As New ProfileSets With {.Doc = Me}
+        Public ReadOnly Property Sketches As New Sketches With {.Doc = Me}
         ''' <summary>Empty until the first base feature (Models.AddFinite…) is made.</summary>
-        Public ReadOnly Property Models As Models
-            Get
-                Return m_Models
-            End Get
-        End Property
-
-        Public ReadOnly Property Constructions As Constructions
-            Get
-                Return m_Constructions
-            End Get
-        End Property
-
-        Public ReadOnly Property CoordinateSystems As CoordinateSystems
-            Get
-                Return m_CoordinateSystems
-            End Get
-        End Property
+        Public ReadOnly Property Models As New Models With {.Doc = Me}
+        Public ReadOnly Property Constructions As New Constructions(Me)
+        Public ReadOnly Property CoordinateSystems As New CoordinateSystems With {.Doc = Me}
 
         Public Property ComponentName As String = ""
 
         Friend Overrides Sub Describe(lines As List(Of String))
             If ComponentName <> "" Then lines.Add("ComponentName " & Listing.Q(ComponentName))
-            For Each p As RefPlane In m_RefPlanes.L
+            For Each p As RefPlane In RefPlanes.L
                 If p.How = "base" Then lines.Add(p.Describe())
             Next
             For Each o In Items
@@ -252,15 +211,10 @@ Namespace SolidEdgePart
     End Class
 
     Public Class ProfileSet
-        Private ReadOnly m_Profiles As Profiles
         Friend Sub New(doc As PartDocument)
-            m_Profiles = New Profiles With {.Doc = doc}
+            Profiles = New Profiles With {.Doc = doc}
         End Sub
         Public ReadOnly Property Profiles As Profiles
-            Get
-                Return m_Profiles
-            End Get
-        End Property
     End Class
 
     Public Class Sketch
@@ -309,12 +263,6 @@ Namespace SolidEdgePart
         Friend ReadOnly Elements As New List(Of Geometry2d)
         Friend AxisLine As Line2d
         Friend Checked As String = ""
-        Private ReadOnly m_Lines As New Lines2d With {.Prof = Me}
-        Private ReadOnly m_Arcs As New Arcs2d With {.Prof = Me}
-        Private ReadOnly m_Circles As New Circles2d With {.Prof = Me}
-        Private ReadOnly m_Splines As New BSplineCurves2d With {.Prof = Me}
-        Private ReadOnly m_Relations As New Relations2d
-        Private ReadOnly m_Dimensions As New Dimensions With {.Prof = Me}
 
         Friend Sub New(doc As PartDocument, plane As RefPlane, number As Integer)
             Me.Doc = doc : Me.Plane = plane : Me.Number = number
@@ -324,36 +272,12 @@ Namespace SolidEdgePart
         Public Property Name As String
         Public Property Visible As Boolean = True
 
-        Public ReadOnly Property Lines2d As Lines2d
-            Get
-                Return m_Lines
-            End Get
-        End Property
-        Public ReadOnly Property Arcs2d As Arcs2d
-            Get
-                Return m_Arcs
-            End Get
-        End Property
-        Public ReadOnly Property Circles2d As Circles2d
-            Get
-                Return m_Circles
-            End Get
-        End Property
-        Public ReadOnly Property BSplineCurves2d As BSplineCurves2d
-            Get
-                Return m_Splines
-            End Get
-        End Property
-        Public ReadOnly Property Relations2d As Relations2d
-            Get
-                Return m_Relations
-            End Get
-        End Property
-        Public ReadOnly Property Dimensions As Dimensions
-            Get
-                Return m_Dimensions
-            End Get
-        End Property
+        Public ReadOnly Property Lines2d As New Lines2d With {.Prof = Me}
+        Public ReadOnly Property Arcs2d As New Arcs2d With {.Prof = Me}
+        Public ReadOnly Property Circles2d As New Circles2d With {.Prof = Me}
+        Public ReadOnly Property BSplineCurves2d As New BSplineCurves2d With {.Prof = Me}
+        Public ReadOnly Property Relations2d As New Relations2d
+        Public ReadOnly Property Dimensions As New Dimensions With {.Prof = Me}
 
         Friend Function To3D(x As Double, y As Double) As Double()
             Return Plane.To3D(x, y)
@@ -401,10 +325,10 @@ Namespace SolidEdgePart
                 lines.Add("  " & Listing.Label(g) & " " & g.Describe() & g.StyleText())
             Next
             If AxisLine IsNot Nothing Then lines.Add("  AxisOfRevolution " & Listing.Label(AxisLine))
-            For Each r As Relation2d In m_Relations.L
+            For Each r As Relation2d In Relations2d.L
                 lines.Add("  Relation " & r.Describe())
             Next
-            For Each d As Dimension In m_Dimensions.L
+            For Each d As Dimension In Dimensions.L
                 lines.Add("  Dimension " & d.Describe())
             Next
         End Sub
@@ -437,77 +361,27 @@ Namespace SolidEdgePart
     Public Class Model
         Friend ReadOnly Doc As PartDocument
         Friend ReadOnly Number As Integer
-        Private ReadOnly m_Features As New ItemList(Of PartFeature)
-        Private ReadOnly m_EP As New ExtrudedProtrusions With {.M = Me}
-        Private ReadOnly m_EC As New ExtrudedCutouts With {.M = Me}
-        Private ReadOnly m_RP As New RevolvedProtrusions With {.M = Me}
-        Private ReadOnly m_RC As New RevolvedCutouts With {.M = Me}
-        Private ReadOnly m_LC As New LoftedCutouts With {.M = Me}
-        Private ReadOnly m_SC As New SweptCutouts With {.M = Me}
-        Private ReadOnly m_HC As New HelixCutouts With {.M = Me}
-        Private ReadOnly m_Patterns As New Patterns With {.M = Me}
-        Private ReadOnly m_Mirrors As New MirrorCopies With {.M = Me}
 
         Friend Sub New(doc As PartDocument, number As Integer)
             Me.Doc = doc : Me.Number = number
         End Sub
 
-        Public ReadOnly Property Features As ItemList(Of PartFeature)
-            Get
-                Return m_Features
-            End Get
-        End Property
-        Public ReadOnly Property ExtrudedProtrusions As ExtrudedProtrusions
-            Get
-                Return m_EP
-            End Get
-        End Property
-        Public ReadOnly Property ExtrudedCutouts As ExtrudedCutouts
-            Get
-                Return m_EC
-            End Get
-        End Property
-        Public ReadOnly Property RevolvedProtrusions As RevolvedProtrusions
-            Get
-                Return m_RP
-            End Get
-        End Property
-        Public ReadOnly Property RevolvedCutouts As RevolvedCutouts
-            Get
-                Return m_RC
-            End Get
-        End Property
-        Public ReadOnly Property LoftedCutouts As LoftedCutouts
-            Get
-                Return m_LC
-            End Get
-        End Property
-        Public ReadOnly Property SweptCutouts As SweptCutouts
-            Get
-                Return m_SC
-            End Get
-        End Property
-        Public ReadOnly Property HelixCutouts As HelixCutouts
-            Get
-                Return m_HC
-            End Get
-        End Property
-        Public ReadOnly Property Patterns As Patterns
-            Get
-                Return m_Patterns
-            End Get
-        End Property
-        Public ReadOnly Property MirrorCopies As MirrorCopies
-            Get
-                Return m_Mirrors
-            End Get
-        End Property
+        Public ReadOnly Property Features As New ItemList(Of PartFeature)
+        Public ReadOnly Property ExtrudedProtrusions As New ExtrudedProtrusions With {.M = Me}
+        Public ReadOnly Property ExtrudedCutouts As New ExtrudedCutouts With {.M = Me}
+        Public ReadOnly Property RevolvedProtrusions As New RevolvedProtrusions With {.M = Me}
+        Public ReadOnly Property RevolvedCutouts As New RevolvedCutouts With {.M = Me}
+        Public ReadOnly Property LoftedCutouts As New LoftedCutouts With {.M = Me}
+        Public ReadOnly Property SweptCutouts As New SweptCutouts With {.M = Me}
+        Public ReadOnly Property HelixCutouts As New HelixCutouts With {.M = Me}
+        Public ReadOnly Property Patterns As New Patterns With {.M = Me}
+        Public ReadOnly Property MirrorCopies As New MirrorCopies With {.M = Me}
 
         ''' <summary>The faces of the model's extruded and revolved features.</summary>
         Public ReadOnly Property Body As Body
             Get
                 Dim b As New Body
-                For Each f As PartFeature In m_Features.L
+                For Each f As PartFeature In Features.L
                     b.Found.AddRange(f.MakeFaces())
                 Next
                 Return b
@@ -522,7 +396,7 @@ Namespace SolidEdgePart
             Next
             f.Params.AddRange(params)
             f.Name = f.GetType().Name & (list.Count + 1)
-            m_Features.Append(f)
+            Features.Append(f)
             Doc.Items.Add(f)
             Return list.Append(f)
         End Function
@@ -786,15 +660,10 @@ Namespace SolidEdgePart
     End Class
 
     Public Class Constructions
-        Private ReadOnly m_Curves As KeyPointCurves
         Friend Sub New(doc As PartDocument)
-            m_Curves = New KeyPointCurves With {.Doc = doc}
+            KeyPointCurves = New KeyPointCurves With {.Doc = doc}
         End Sub
         Public ReadOnly Property KeyPointCurves As KeyPointCurves
-            Get
-                Return m_Curves
-            End Get
-        End Property
     End Class
 
     ''' <summary>A 3D curve through points, some of them held on other elements (paths).</summary>
