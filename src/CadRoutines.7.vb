@@ -226,7 +226,7 @@ Partial Module CadRoutines
             Dim strName As String = objOccurrence2.OccurrenceFileName
 
             If New FileInfo(strName).Name = strPart2 & ".par" Then
-                If intInstance = intInstance1 Then
+                If intInstance = intInstance2 Then
                     blnIsPart2Found = True
                     Exit For
 
@@ -346,7 +346,7 @@ Partial Module CadRoutines
             Dim strName As String = objOccurrence2.OccurrenceFileName
             If New FileInfo(strName).Name = strPart2 & ".par" Then
 
-                If intInstance = intInstance1 Then
+                If intInstance = intInstance2 Then
                     blnIsPart2Found = True
                     Exit For
 
@@ -472,7 +472,7 @@ Partial Module CadRoutines
             Dim strName As String = objOccurrence2.OccurrenceFileName
             If New FileInfo(strName).Name = strPart2 & ".par" Then
 
-                If intInstance = intInstance1 Then
+                If intInstance = intInstance2 Then
                     blnIsPart2Found = True
                     Exit For
 
