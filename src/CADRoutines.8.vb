@@ -95,7 +95,7 @@ Partial Module CadRoutines
             SetCustomInfo(objCadPart, PreString & "mgFace Width", "", myGear.Face_Width.ToString, 0, Action)
             SetCustomInfo(objCadPart, PreString & "Diameter True Involute Form", "", mySpur.Diameter_True_Involute_Form.ToString, 0, Action)
 
-            SetCustomInfo(objCadPart, PreString & "BlankOD", "", objSpurGear.Blank_OD_of_Internal_Gear.ToString, 0, Action)
+            SetCustomInfo(objCadPart, PreString & "BlankOD", "", mySpur.Blank_OD_of_Internal_Gear.ToString, 0, Action)
 
             ' The coefficients are written only for Custom_Coefficients. Free_Form writes the
             ' mate's free-form tooth values instead. Every other standard writes neither group, so

@@ -520,11 +520,10 @@ Partial Module CadRoutines
 
             Dim CO As SplineInternal = sk.objBore
             Dim skB As PartFeaturesALL = CO.PartCAD(myAP, False)
-            ' The extrude depths use the spline's own scale. The sketch and the pattern radius use
-            ' the main part's factor.
+            ' The spline's sketch, extrude depths and pattern radius use the spline's own scale.
             Dim dblSplineSF As Double = CadScale(CO, CadUnits.ciM)
             If skB.SketchExtrudeTooth IsNot Nothing Then
-                objSketch = DrawSketch(partModel, skB.SketchExtrudeTooth.SketchCI.Entities, skB.SketchExtrudeTooth.SketchCI.Plane, Nothing, objAxis, skB.SketchExtrudeTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, True)
+                objSketch = DrawSketch(partModel, skB.SketchExtrudeTooth.SketchCI.Entities, skB.SketchExtrudeTooth.SketchCI.Plane, Nothing, objAxis, skB.SketchExtrudeTooth.SketchCI.SketchName, Nothing, dblSplineSF, 0, True)
 
                 If objSketch IsNot Nothing Then
                     colProf.Clear()
@@ -535,7 +534,7 @@ Partial Module CadRoutines
             If colProf.Count > 0 Then
                 ' The pattern is skipped when the first stored feature is Nothing.
                 If colProf(1) IsNot Nothing Then
-                    AID = PatternCircularCI(objCAD, partModel, colProf(1).Name, colProf, "", objAxis, skB.Pattern.TeethToPattern, 0, skB.Pattern.RepeatIncrement, skB.Pattern.Name, True, skB.Pattern.dblPatternRadius * dblSFactor)
+                    AID = PatternCircularCI(objCAD, partModel, colProf(1).Name, colProf, "", objAxis, skB.Pattern.TeethToPattern, 0, skB.Pattern.RepeatIncrement, skB.Pattern.Name, True, skB.Pattern.dblPatternRadius * dblSplineSF)
                 End If
             End If
             If sk.AuxiliarySketch.SketchCI.Entities IsNot Nothing Then

@@ -82,13 +82,26 @@ Public Class HubBore
     ''' Fills the hub revolves, the bore revolve and the keyway of sk for a body whose faces lie at
     ''' +dblFaceWidth/2 (side 1) and -dblFaceWidth/2 (side 2) along the axis. The revolve sketches
     ''' are on the Top plane with x radial and y along the axis; the keyway is on the Front plane.
+    ''' The assembly's parts mated to this one hand on the spline cut as its bore (a Bore mate) and
+    ''' the parts joined to its sides; a spline bore is bored to the spline's minor diameter.
     ''' </summary>
     Protected Sub AddHubBore(ByVal sk As PartFeaturesALL, ByVal dblFaceWidth As Double)
+        For Each objAP As AssyPosition In objAssemblyGearTeq.colAssyPositions
+            If objAP.objComponentParent Is Me Then
+                Select Case objAP.Mate_Type
+                    Case MateType.Bore
+                        sk.objBore = objAP.objComponent
+                    Case MateType.Joined_Part_Side_1, MateType.Joined_Part_Side_2
+                        If sk.colJoinedObjects Is Nothing Then sk.colJoinedObjects = New Collection
+                        sk.colJoinedObjects.Add(objAP)
+                End Select
+            End If
+        Next
         Dim dblHalf As Double = dblFaceWidth / 2
         Dim dblL1 As Double = dblHalf + m_dblHubProjection(1)
         Dim dblL2 As Double = dblHalf + m_dblHubProjection(2)
         If sk.SketchRevolveBase.Axis Is Nothing Then sk.SketchRevolveBase.Axis = New LineCI(0, -dblL2, 0, dblL1)
-        Dim r As Double = m_dblBore / 2
+        Dim r As Double = If(TypeOf sk.objBore Is SplineInternal, sk.objBore.Diameter_Minor_Minimum / 2, m_dblBore / 2)
         Dim hub() As RevolveCI = {Nothing, sk.HubRevolve1, sk.HubRevolve2}
         For intSide As Integer = 1 To 2
             If m_dblHubProjection(intSide) > 0 AndAlso m_dblHubDiameter(intSide) / 2 > r Then

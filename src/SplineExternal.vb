@@ -561,7 +561,7 @@ Public MustInherit Class Spline
             .Depth1 = fw / 2
             .Depth2 = fw / 2
             .intSideSE = 2
-            .Offset = off
+            .Offset = -off
         End With
         With sk.Pattern
             .Name = "ToothPattern"
