@@ -21,11 +21,10 @@ Public Class ACMEScrewThreadSet
         Left_Hand
     End Enum
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private ReadOnly m_objAnnotation As New AnnotationACME
 
     Public Property strName As String = "ACME"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property ACME_Standard As ACMEStandard = ACMEStandard.ASME_B1_5_General_Purpose
     Public Property ACME_Class As ACMEClass = ACMEClass.Class_2G
     ''' <summary>The basic major diameter D, the size of the thread.</summary>
@@ -41,21 +40,6 @@ Public Class ACMEScrewThreadSet
     Public ReadOnly Property Annotation As AnnotationACME
         Get
             Return m_objAnnotation
-        End Get
-    End Property
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
         End Get
     End Property
 

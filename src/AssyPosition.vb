@@ -46,9 +46,9 @@ Public Class AssyPosition
             If Not (TypeOf objComponent Is Spur AndAlso TypeOf objComponentParent Is Spur) Then Return 0
             Dim g1 As Spur = objComponent, g2 As Spur = objComponentParent
             If g1.External_Internal_Rack = Spur.ExternalInternalRack.Internal Or g2.External_Internal_Rack = Spur.ExternalInternalRack.Internal Then
-                Return Math.Abs(g1.Diameter_Pitch - g2.Diameter_Pitch) / 2
+                Return Math.Abs(g1.dblPitchDiameter - g2.dblPitchDiameter) / 2
             End If
-            Return (g1.Diameter_Pitch + g2.Diameter_Pitch) / 2
+            Return (g1.dblPitchDiameter + g2.dblPitchDiameter) / 2
         End Get
     End Property
 
@@ -63,7 +63,7 @@ Public Class AssyPosition
             Dim g1 As Spur = objComponent, g2 As Spur = objComponentParent
             If g1.External_Internal_Rack = Spur.ExternalInternalRack.Internal Then g1 = objComponentParent : g2 = objComponent
             Dim k As Integer = If(g2.External_Internal_Rack = Spur.ExternalInternalRack.Internal, -1, 1)
-            Dim at As Double = g1.Pressure_Angle * Deg2Rad
+            Dim at As Double = g1.dblPressureAngle * Deg2Rad
             Dim dblInvW As Double = Inv(at) + 2 * Math.Tan(g1.Pressure_Angle_Normal * Deg2Rad) *
                 (g2.Addendum_Modification_Coefficient + k * g1.Addendum_Modification_Coefficient) / (g2.intNumberOfTeeth + k * g1.intNumberOfTeeth)
             Return a * Math.Cos(at) / Math.Cos(InvInverse(dblInvW)) - a

@@ -37,11 +37,10 @@ Public Class BeltPulley
         New Double() {34, 12.99, 36, 17.0, 38}, New Double() {36, 3.49, 38, 6.0, 40, 12.0, 42},
         New Double() {38, 9.99, 40, 16.0, 42}, New Double() {38, 15.99, 40, 22.4, 42}}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_intGrooves As Integer = 2
 
     Public Property strName As String = "Belt Pulley"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property Annotation As New AnnotationBeltPulley
     Public Property Belt_Section As BeltSection = BeltSection.B
     Public Property Deep_Groove As Boolean
@@ -51,21 +50,6 @@ Public Class BeltPulley
         dblBore(Me) = 1
     End Sub
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
     Private ReadOnly Property U As Double
         Get
             Return If(Units = ciUnits.Inches, 1, 25.4)

@@ -47,7 +47,6 @@ Public Class Bevel
     Private Shared ReadOnly MaterialData(,) As Double = {{91000, 77000, 29700, 0.29, 0}, {95000, 60200, 29700, 0.29, 0},
         {30000, 109000, 14500, 0.26, 0}, {44000, 22000, 15000, 0.34, 0}, {10000, 18000, 450, 0.35, 0.02}, {12000, 12500, 420, 0.39, 0.015}}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Public intNumberOfTeeth As Integer = 18
     ''' <summary>Outer transverse diametral pitch, teeth per inch (module = 25.4 / P).</summary>
     Public dblDiametralPitch As Double = 10
@@ -84,7 +83,7 @@ Public Class Bevel
     Private m_blnRecalculate As Boolean
 
     Public Property strName As String = "Bevel"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property Annotation As New AnnotationBevel
     Public Property Material As GearMaterial = GearMaterial.Steel_AISI_4140
     ''' <summary>AGMA 2000 quality number Q.</summary>
@@ -126,21 +125,6 @@ Public Class Bevel
         End Set
     End Property
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
 
     Public Property Number_of_Teeth As Integer
         Get

@@ -16,12 +16,11 @@ End Enum
 Public Class CycloidalSet
     Inherits HubBore
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Public intLobes As Integer = 10
     Public dblEccentricRadius As Double = 0.1
 
     Public Property strName As String = "Cycloidal"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property Create_Lobes_and_or_Pins As CycloidalCreation = CycloidalCreation.Both_Pin_and_Lobe
     ''' <summary>The diameter of the circle through the pin centres.</summary>
     Public Property Pitch_Diameter As Double = 4
@@ -33,21 +32,6 @@ Public Class CycloidalSet
         dblBore(Me) = 1
     End Sub
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
     Public Property Number_of_Lobes As Integer
         Get
             Return intLobes

@@ -9,13 +9,12 @@
 Public Class Elliptical
     Inherits HubBore
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private ReadOnly m_objAnnotation As New AnnotationElliptical
     Private m_dblModule As Double = 25.4 / 12
     Public intNumberOfTeeth As Integer = 24
 
     Public Property strName As String = "Elliptical"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     ''' <summary>The eccentricity of the pitch ellipse, 0 (a circle) to below 1.</summary>
     Public Property Eccentricity As Double = 0.3
     Public Property Pressure_Angle As Double = 20
@@ -35,21 +34,6 @@ Public Class Elliptical
         End Get
     End Property
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
     Public Property Number_of_Teeth As Integer
         Get
             Return intNumberOfTeeth

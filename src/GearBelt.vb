@@ -43,11 +43,10 @@ Public Class GearBelt
         {8 * mm, 0.686 * mm, 0, 6.08 * mm, 3.38 * mm, 6 * mm, 2 * mm, 6 * mm},
         {14 * mm, 1.397 * mm, 0, 10.64 * mm, 6.02 * mm, 10 * mm, 3 * mm, 9 * mm}}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_intTeeth As Integer = 24
 
     Public Property strName As String = "Timing Pulley"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property Annotation As New AnnotationGearBelt
     Public Property Belt_Pitch As BeltPitch = BeltPitch.XL
     Public Property Belt_Width As Double = 0.375
@@ -60,21 +59,6 @@ Public Class GearBelt
         Me(2) = 0.375
     End Sub
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
     ' Column i of the table in part units.
     Private Function T(ByVal i As Integer) As Double
         Return m_Table(Belt_Pitch, i) * If(i = 2, 1, If(Units = ciUnits.Inches, 1, 25.4))

@@ -1,15 +1,16 @@
 ''' <summary>
-''' The hub and bore data shared by the component kinds: bore, bore chamfer, and per side (1 and 2)
+''' The data shared by the component kinds: units, internal ID, bore, bore chamfer, and per side (1 and 2)
 ''' the hub diameter, fillet and projection, with the keyway. The projection is the default
 ''' property, so sOut(1) = sIn(1) copies side 1.
 ''' </summary>
 <Serializable>
-Public Class HubBore
+Public MustInherit Class HubBore
     Public Enum BushingSide
         Side_1 = 1
         Side_2 = 2
     End Enum
 
+    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_dblBore As Double
     Private m_dblBoreChamfer As Double
     Private m_dblHubDiameter(2) As Double
@@ -17,6 +18,27 @@ Public Class HubBore
     Private m_dblHubProjection(2) As Double
     Private m_blnKeyway As Boolean
     Private m_dblKeywayPosition As Double
+
+    ''' <summary>The length units of the component; each kind keeps its own.</summary>
+    Public MustOverride Property Units As ciUnits
+    <Browsable(False)>
+    Public ReadOnly Property strInternalID As String
+        Get
+            Return m_strInternalID
+        End Get
+    End Property
+    Public ReadOnly Property LengthUnits As String
+        Get
+            Return If(Units = ciUnits.Inches, "in", "mm")
+        End Get
+    End Property
+    ''' <summary>The Format$ pattern of the component's lengths.</summary>
+    <Browsable(False)>
+    Public ReadOnly Property strDecimals As String
+        Get
+            Return DecimalFormat(Units)
+        End Get
+    End Property
 
     ''' <summary>The bore diameter of objOwner, the component that holds this data.</summary>
     Public Property dblBore(ByVal objOwner As Object) As Double

@@ -60,7 +60,6 @@ Public MustInherit Class Spline
         Cold_Rolling
     End Enum
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Public intNumberOfTeeth As Integer = 24
     Public dblFaceWidth As Double = 1
     ''' <summary>The module of a metric spline, mm.</summary>
@@ -80,13 +79,8 @@ Public MustInherit Class Spline
     Public Property Tolerance_Grade As ToleranceGrades = ToleranceGrades.Grade_9
     Public Property Manufacturing_Method_DIN As ManufacturingMethods
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
     ''' <summary>Inches for ANSI B92.1, millimetres otherwise; choosing inches picks B92.1, millimetres on B92.1 picks ISO 4156.</summary>
-    Public Property Units As ciUnits
+    Public Overrides Property Units As ciUnits
         Get
             Return If(Inch, ciUnits.Inches, ciUnits.Millimeters)
         End Get
@@ -97,16 +91,6 @@ Public MustInherit Class Spline
                 Standard = Standards.ISO_4156
             End If
         End Set
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Inch, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
     End Property
     Public Property Number_of_Teeth As Integer
         Get

@@ -37,7 +37,6 @@ Public Class Sprocket
     Private Shared ReadOnly m_Pt() As Double = {0.252, 0.399, 0.566, 0.713, 0.897, 1.153, 1.409, 1.789, 1.924, 2.305, 2.592, 2.817, 3.458}
     Private Shared ReadOnly m_PtH() As Double = {0, 0, 0, 0, 1.028, 1.283, 1.539, 1.924, 2.055, 2.437, 2.723, 3.083, 3.985}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_Chain As ChainNumber = ChainNumber.ANSI_40
     Private m_intTeeth As Integer = 20
     Private m_intStrands As Integer = 1
@@ -46,7 +45,7 @@ Public Class Sprocket
     Private m_dblThickness As Double
 
     Public Property strName As String = "Sprocket"
-    Public Property Units As ciUnits = ciUnits.Inches
+    Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property Annotation As New AnnotationSprocket
     ''' <summary>The value of Chain_Series.</summary>
     <Browsable(False)> Public Property intSeries As Integer
@@ -60,21 +59,6 @@ Public Class Sprocket
         Me(1) = 0.75
     End Sub
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(Units)
-        End Get
-    End Property
     ' Inches to the part's units.
     Private ReadOnly Property U As Double
         Get

@@ -139,7 +139,6 @@ Public Class Spur
         {12, 20, 25, 30, 40, 50}, {20, 30, 40, 50, 60, 80}, {30, 50, 60, 80, 100, 120}, {50, 80, 100, 120, 160, 200},
         {80, 120, 160, 200, 250, 300}, {120, 200, 250, 300, 400, 500}, {200, 300, 400, 500, 600, 800}}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_Units As ciUnits = ciUnits.Inches
     Private m_Standard As Standards = Standards.AGMA_20_Full_Depth
     Private m_Material As GearMaterial = GearMaterial.Steel_1020
@@ -172,7 +171,7 @@ Public Class Spur
 #Region "Inputs"
     ''' <summary>Changing the units converts the length inputs.</summary>
     <Category("Input")>
-    Public Property Units As ciUnits
+    Public Overrides Property Units As ciUnits
         Get
             Return m_Units
         End Get
@@ -719,22 +718,6 @@ Public Class Spur
 #End Region
 
 #Region "Geometry"
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(m_Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    <Browsable(False)>
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(m_Units)
-        End Get
-    End Property
     ''' <summary>Length units per inch.</summary>
     <Browsable(False)>
     Public ReadOnly Property inch As Double

@@ -66,7 +66,6 @@ Public Class WormGearSet
         {31000, 109000, 8000, 14500, 0.211, 0.0104},
         {40000, 25000, 12000, 16100, 0.349, 0.0156}}
 
-    Private ReadOnly m_strInternalID As String = Guid.NewGuid.ToString
     Private m_Units As ciUnits = ciUnits.Inches
     Private m_dblWormLength As Double
     Private m_dblFaceWidth As Double = 0.625
@@ -113,13 +112,8 @@ Public Class WormGearSet
         dblHubProjectionSide(1) = 0.5
     End Sub
 
-    Public ReadOnly Property strInternalID As String
-        Get
-            Return m_strInternalID
-        End Get
-    End Property
     ''' <summary>Changing the units converts every length input, so the set keeps its size.</summary>
-    Public Property Units As ciUnits
+    Public Overrides Property Units As ciUnits
         Get
             Return m_Units
         End Get
@@ -134,16 +128,6 @@ Public Class WormGearSet
             Next
             m_Units = value
         End Set
-    End Property
-    Public ReadOnly Property LengthUnits As String
-        Get
-            Return If(m_Units = ciUnits.Inches, "in", "mm")
-        End Get
-    End Property
-    Public ReadOnly Property strDecimals As String
-        Get
-            Return DecimalFormat(m_Units)
-        End Get
     End Property
 
 #Region "Geometry"
