@@ -21,8 +21,6 @@ Public Class ACMEScrewThreadSet
         Left_Hand
     End Enum
 
-    Private ReadOnly m_objAnnotation As New AnnotationACME
-
     Public Property strName As String = "ACME"
     Public Overrides Property Units As ciUnits = ciUnits.Inches
     Public Property ACME_Standard As ACMEStandard = ACMEStandard.ASME_B1_5_General_Purpose
@@ -36,12 +34,6 @@ Public Class ACMEScrewThreadSet
     Public Property Length_Screw As Double = 6
     Public Property Length_Nut As Double = 1.5
     Public Property Diameter_Nut_Blank As Double = 1.75
-
-    Public ReadOnly Property Annotation As AnnotationACME
-        Get
-            Return m_objAnnotation
-        End Get
-    End Property
 
     ' Part units per inch, the pitch P and the size D in inches.
     Private ReadOnly Property u As Double
@@ -273,9 +265,9 @@ Public Class ACMEScrewThreadSet
             .SketchCI.Add(New LineCI(ro, y, ri, y))
             .SketchCI.Add(New LineCI(ri, y, ri, -y))
         End With
-        ' The open side of the space lies 0.1P past the crest of the mating surface.
+        ' The open side of the space lies 0.1P beyond the part's own crest, outside its body.
         Dim rOpen As Double = If(intSide = 1, ro, ri) + intSide * 0.1 * Pu
-        Dim t As Double = Math.Tan(14.5 * Math.PI / 180)
+        Dim t As Double = Math.Tan(14.5 * Deg2Rad)
         Dim y0 As Double = -y - Pu
         Dim w1 As Double = Pu / 4 + intSide * (rr - rp) * t
         Dim w2 As Double = Pu / 4 + intSide * (rOpen - rp) * t

@@ -24,7 +24,7 @@ Public Class AnnotationElliptical
         Return AnnotationLines(items, strHeader)
     End Function
 
-    ''' <summary>One line per selected row of items (selector, label, property name), labels padded to 20.</summary>
+    ''' <summary>The note builder of the annotation classes: one line per selected row of items (selector, label, property name), labels padded to 20.</summary>
     Friend Shared Function AnnotationLines(ByVal items(,) As Object, ByVal strHeader As String) As String
         Dim strText As String = ""
         For i As Integer = 0 To items.GetUpperBound(0)

@@ -11,7 +11,7 @@ Public Class AnnotationGearBelt
     <Category("Annotation Selector")> Public Property Flanged As Boolean = True
 
     Public Function CreateAnnotationString(ByVal strHeader As String) As String
-        Return AnnotationSprocket.Lines({{Number_of_Teeth, "Number of Teeth:", "Number of Teeth"}, {Belt_Pitch, "Belt Pitch:", "Belt Pitch"},
+        Return AnnotationElliptical.AnnotationLines({{Number_of_Teeth, "Number of Teeth:", "Number of Teeth"}, {Belt_Pitch, "Belt Pitch:", "Belt Pitch"},
             {Belt_Width, "Belt Width:", "Belt Width"}, {Pitch_Diameter, "Pitch Diameter:", "Pitch Diameter"},
             {Flanged, "Flanged:", "Flanged"}}, strHeader)
     End Function

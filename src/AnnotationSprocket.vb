@@ -16,19 +16,10 @@ Public Class AnnotationSprocket
     <Category("Annotation Selector")> Public Property Double_Pitch_Single_Duty As Boolean = True
 
     Public Function CreateAnnotationString(ByVal strHeader As String) As String
-        Return Lines({{Number_of_Teeth, "Number of Teeth:", "Number of Teeth"}, {Chain_Number, "Chain Number:", "Chain Number"},
+        Return AnnotationElliptical.AnnotationLines({{Number_of_Teeth, "Number of Teeth:", "Number of Teeth"}, {Chain_Number, "Chain Number:", "Chain Number"},
             {Chain_Pitch, "Chain Pitch:", "Chain Pitch"}, {Pitch_Diameter, "Pitch Diameter:", "Pitch Diameter"},
             {Roller_Diameter, "Roller Diameter:", "Diameter Roller"}, {Sprocket_Width, "Sprocket Width:", "Sprocket Width"},
             {Number_of_Strands, "Strands:", "Number of Strands"}, {Series, "Series:", "Series"},
             {Pointed_Tooth, "Pointed Tooth:", "Pointed Tooth"}, {Double_Pitch_Single_Duty, "Double Pitch:", "Double Pitch Single Duty"}}, strHeader)
-    End Function
-
-    ''' <summary>One line per selected row of items (selector, label, property name), the label padded to 20.</summary>
-    Friend Shared Function Lines(ByVal items(,) As Object, ByVal strHeader As String) As String
-        Dim strText As String = ""
-        For i As Integer = 0 To items.GetUpperBound(0)
-            If CBool(items(i, 0)) Then strText &= CadCase(CStr(items(i, 1)).PadRight(20)) & strHeader & """" & CStr(items(i, 2)) & """" & vbNewLine
-        Next
-        Return strText
     End Function
 End Class

@@ -162,18 +162,17 @@ Public Class AnnotationSpur
     ''' the older, shorter one: teeth, pitch, pressure angle, helix, pitch diameter and tooth thickness only.
     ''' </summary>
     Public Function CreateAnnotationString(ByVal strHeader As String, ByVal blnHelical As Boolean, ByVal enmType As Spur.ExternalInternalRack, ByVal blnLegacy As Boolean) As String
-        Dim strText As String = ""
         Dim blnOK() As Boolean = {True, blnHelical, enmType <> Spur.ExternalInternalRack.Rack, enmType <> Spur.ExternalInternalRack.Rack,
             enmType = Spur.ExternalInternalRack.External, enmType = Spur.ExternalInternalRack.Internal}
+        Dim items(m_Items.GetUpperBound(0), 2) As Object
         For i As Integer = 0 To m_Items.GetUpperBound(0)
             Dim intSel As Integer = CInt(m_Items(i, 0))
-            If Not m_bln(intSel) OrElse Not blnOK(CInt(m_Items(i, 1))) Then Continue For
-            If blnLegacy AndAlso intSel > 5 AndAlso intSel <> 10 Then Continue For
             Dim strName As String = m_Items(i, 2).Replace("@", If(enmType = Spur.ExternalInternalRack.Internal, "Between", "Over")) _
                 .Replace("#", If(blnHelical, "Balls", "Pins")).Replace("Balls Diameter", "Ball Diameter").Replace("Pins Diameter", "Pin Diameter")
-            strText = strText & CadCase((strName & ":").PadRight(20)) & strHeader & """" & strName & """" & vbNewLine
+            items(i, 0) = m_bln(intSel) AndAlso blnOK(CInt(m_Items(i, 1))) AndAlso Not (blnLegacy AndAlso intSel > 5 AndAlso intSel <> 10)
+            items(i, 1) = strName & ":"
+            items(i, 2) = strName
         Next
-        ' Returns an empty string when no selected item applies.
-        Return strText
+        Return AnnotationElliptical.AnnotationLines(items, strHeader)
     End Function
 End Class

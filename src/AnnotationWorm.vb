@@ -37,10 +37,6 @@ Public Class AnnotationWorm
             {Lead_Angle, "Lead Angle:", "Lead Worm Angle"}, {Hand, "Hand:", "Direction Gear"},
             {Center_Distance, "Center Distance:", "Center Distance"}, {Pin_Diameter, "Pin Diameter:", "Pin Diameter"},
             {Over_3_Pins, "Over 3 Pins:", "Over 3 Pins"}}
-        Dim strText As String = ""
-        For i As Integer = 0 To items.GetUpperBound(0)
-            If items(i, 0) Then strText &= CadCase(CStr(items(i, 1)).PadRight(20)) & strHeader & """" & items(i, 2) & """" & vbNewLine
-        Next
-        Return strText
+        Return AnnotationElliptical.AnnotationLines(items, strHeader)
     End Function
 End Class

@@ -41,7 +41,7 @@ Public Class BeltPulley
 
     Public Property strName As String = "Belt Pulley"
     Public Overrides Property Units As ciUnits = ciUnits.Inches
-    Public Property Annotation As New AnnotationBeltPulley
+    Public ReadOnly Property Annotation As New AnnotationBeltPulley
     Public Property Belt_Section As BeltSection = BeltSection.B
     Public Property Deep_Groove As Boolean
     Public Property dblPitchDiameter As Double = 5

@@ -262,14 +262,6 @@ Public Class Bevel
             dblWeb = value
         End Set
     End Property
-    Public Property Bore As Double
-        Get
-            Return dblBore(Me)
-        End Get
-        Set(ByVal value As Double)
-            dblBore(Me) = value
-        End Set
-    End Property
     Public Property Lead_Crowning_Type As LeadCrowning
         Get
             Return m_Crowning

@@ -125,7 +125,7 @@ Partial Module CadRoutines
                                     ByVal Name As String, ByVal IsCut As Boolean) As Object
         If objSketch Is Nothing OrElse objAxis Is Nothing Then Return Nothing
         frmGearTrax.DrawStatusText(If(IsCut, "Cutting: ", "Revolving: ") & Name)
-        Dim arr() As Object = {objSketch}, a As Double = Degrees * Math.PI / 180, f As Object
+        Dim arr() As Object = {objSketch}, a As Double = Degrees * Deg2Rad, f As Object
         Try
             If objCadPart.Models.Count = 0 Then
                 If IsCut Then Return Nothing
@@ -185,7 +185,7 @@ Partial Module CadRoutines
         frmGearTrax.DrawStatusText("Patterning: " & strFeatureName)
         SetName(objAxis, strAxisName)
         If intGoNoGoSector > 0 Then intCount = intGoNoGoSector
-        If Not blnRadians Then dblIncrement *= Math.PI / 180
+        If Not blnRadians Then dblIncrement *= Deg2Rad
         Dim arr(colFeatures.Count - 1) As Object
         For i As Integer = 1 To colFeatures.Count
             arr(i - 1) = colFeatures(i)

@@ -9,7 +9,6 @@
 Public Class Elliptical
     Inherits HubBore
 
-    Private ReadOnly m_objAnnotation As New AnnotationElliptical
     Private m_dblModule As Double = 25.4 / 12
     Public intNumberOfTeeth As Integer = 24
 
@@ -24,15 +23,11 @@ Public Class Elliptical
     Public Property Backlash As Double
     Public Property Thickness As Double = 0.5
 
+    Public ReadOnly Property Annotation As New AnnotationElliptical
+
     Public Sub New()
         dblBore(Me) = 0.5
     End Sub
-
-    Public ReadOnly Property Annotation As AnnotationElliptical
-        Get
-            Return m_objAnnotation
-        End Get
-    End Property
 
     Public Property Number_of_Teeth As Integer
         Get
@@ -123,8 +118,7 @@ Public Class Elliptical
         Dim a As Double = Major_Radius, b As Double = Minor_Radius, c As Double = a * Eccentricity
         Dim N As Integer = Math.Max(1, intNumberOfTeeth), p As Double = Pitch_Circular, m As Double = mU
         Dim ha As Double = Coefficient_Addendum * m, hf As Double = (Coefficient_Addendum + Coefficient_Clearance) * m
-        Dim alpha As Double = Pressure_Angle * Math.PI / 180
-        Dim invA As Double = Math.Tan(alpha) - alpha
+        Dim alpha As Double = Pressure_Angle * Deg2Rad
 
         ' Arc length arc(i) at t = i·2π/nS, by Simpson's rule on each step.
         Dim nS As Integer = 4096, dt As Double = 2 * Math.PI / nS
@@ -175,13 +169,12 @@ Public Class Elliptical
                 Dim beta As Double = Math.Atan2(ny, nx)
                 Dim rb As Double = rho * Math.Cos(alpha), rf As Double = rho - hf, rt As Double = rho + ha + m / 4
                 Dim r0 As Double = Math.Max(rb, rf)
-                Dim psiP As Double = (p + Backlash) / (4 * rho) - invA
+                Dim psiP As Double = (p + Backlash) / (4 * rho) - Inv(alpha)
                 Dim fr(nf, 1) As Double, fl(nf, 1) As Double
                 Dim psi As Double
                 For i As Integer = 0 To nf
                     Dim r As Double = r0 + (rt - r0) * i / nf
-                    Dim ar As Double = Math.Acos(rb / r)
-                    psi = psiP + Math.Tan(ar) - ar
+                    psi = psiP + Inv(Math.Acos(rb / r))
                     If i = 0 And rf < rb Then
                         .SketchCI.Add(New LineCI(cx + rf * Math.Cos(beta - psi), cy + rf * Math.Sin(beta - psi), cx + r * Math.Cos(beta - psi), cy + r * Math.Sin(beta - psi)))
                         .SketchCI.Add(New LineCI(cx + rf * Math.Cos(beta + psi), cy + rf * Math.Sin(beta + psi), cx + r * Math.Cos(beta + psi), cy + r * Math.Sin(beta + psi)))

@@ -67,7 +67,7 @@ Public Module Formulas
     ''' <summary>The Format$ pattern for a length: four decimals in inches, three in millimetres, one more for High.</summary>
     Public Function DecimalFormat(ByVal Units As ciUnits) As String
         Dim intPlaces As Integer = If(Units = ciUnits.Inches, 4, 3)
-        If objOptions IsNot Nothing AndAlso objOptions.Decimal_Places = Options.enmDecimalPlaces.High Then intPlaces += 1
+        If objOptions.Decimal_Places = Options.enmDecimalPlaces.High Then intPlaces += 1
         Return "0." & New String("0"c, intPlaces)
     End Function
 

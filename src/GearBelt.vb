@@ -47,7 +47,7 @@ Public Class GearBelt
 
     Public Property strName As String = "Timing Pulley"
     Public Overrides Property Units As ciUnits = ciUnits.Inches
-    Public Property Annotation As New AnnotationGearBelt
+    Public ReadOnly Property Annotation As New AnnotationGearBelt
     Public Property Belt_Pitch As BeltPitch = BeltPitch.XL
     Public Property Belt_Width As Double = 0.375
     ''' <summary>Flanges rise the belt thickness above the outside diameter; pressed ones are half the belt thickness thick, cast ones the whole.</summary>

@@ -63,9 +63,9 @@ Public MustInherit Class Spline
     Public intNumberOfTeeth As Integer = 24
     Public dblFaceWidth As Double = 1
     ''' <summary>The module of a metric spline, mm.</summary>
-    Public dblModule As Double = 2
+    Private dblModule As Double = 2
     ''' <summary>DIN 5480 reference diameter d_B, mm; 0 takes m·(z + 1.1), no profile shift.</summary>
-    Public dblReferenceDiameter As Double
+    Private dblReferenceDiameter As Double
     Private m_dblP As Double = 16
     Private m_dblPs As Double = 32
 
@@ -117,13 +117,10 @@ Public MustInherit Class Spline
             If Inch Then m_dblP = value Else dblModule = 25.4 / value
         End Set
     End Property
-    Public Property dblDiametralPitch As Double
+    Public ReadOnly Property dblDiametralPitch As Double
         Get
             Return Pitch_Diametral
         End Get
-        Set(ByVal value As Double)
-            Pitch_Diametral = value
-        End Set
     End Property
     ''' <summary>The stub pitch (2·P in B92.1), which sets nothing but the name "P/Ps".</summary>
     Public Property Pitch_Diametral_Stub As Double
@@ -134,13 +131,10 @@ Public MustInherit Class Spline
             m_dblPs = value
         End Set
     End Property
-    Public Property dblStubPitch As Double
+    Public ReadOnly Property dblStubPitch As Double
         Get
             Return Pitch_Diametral_Stub
         End Get
-        Set(ByVal value As Double)
-            Pitch_Diametral_Stub = value
-        End Set
     End Property
     ''' <summary>The module in mm; 25.4/P for an inch spline.</summary>
     Public Property Modular As Double
@@ -277,11 +271,13 @@ Public MustInherit Class Spline
         Return Format$(v, "0.###")
     End Function
 
-    ''' <summary>Basic space width (True) or tooth thickness at the pitch diameter; B92.1 widens the 37.5° and 45° space by 0.1/P and 0.2/P.</summary>
-    Protected Function Basic(ByVal blnSpace As Boolean) As Double
+    ''' <summary>
+    ''' The basic space width at the pitch diameter, which is also the basic tooth thickness: side fits mate
+    ''' at zero effective clearance. B92.1 widens the 37.5° and 45° space (and so the mating tooth) by 0.1/P and 0.2/P.
+    ''' </summary>
+    Protected Function Basic() As Double
         If Standard = Standards.DIN_5480 Then Return Math.PI * Mn / 2 + 2 * XM * Math.Tan(Alpha)
-        Dim e As Double = Math.PI * Mn / 2 + If(Inch, {0, 0, 0, 0.1, 0.2}(Root_and_Fit) * Mn, 0)
-        Return If(blnSpace, e, Math.PI * Mn - e)
+        Return Math.PI * Mn / 2 + If(Inch, {0, 0, 0, 0.1, 0.2}(Root_and_Fit) * Mn, 0)
     End Function
 
     ' ISO 286 size ranges (mm) and the ISO 4156 fundamental deviations d, e, f (µm) over them.
@@ -295,16 +291,19 @@ Public MustInherit Class Spline
         Next
         Return Bounds.Length - 1
     End Function
-    ''' <summary>ISO 286 tolerance unit i (µm) of the range holding D mm.</summary>
-    Protected Shared Function ToleranceUnit(ByVal D As Double) As Double
-        Dim k As Integer = Range(D)
-        Dim dm As Double = Math.Sqrt(If(k = 0, 1, Bounds(k - 1)) * Bounds(k))
-        Return 0.45 * dm ^ (1 / 3) + 0.001 * dm
+    ''' <summary>The tolerance unit i = 0.45·∛D + 0.001·D (µm, D in mm) of ISO 286 and ISO 4156.</summary>
+    Private Shared Function ToleranceUnit(ByVal D As Double) As Double
+        Return 0.45 * D ^ (1 / 3) + 0.001 * D
     End Function
-    ''' <summary>ISO 286 grade IT10/11/12 for D mm, mm, the grade by module per ISO 4156 (DIN: IT11).</summary>
+    ''' <summary>ISO 286 grade IT10/11/12 (on the range holding D mm), mm, the grade by module per ISO 4156 (DIN: IT11).</summary>
     Private Function IT(ByVal D As Double) As Double
         Dim k As Double = If(Standard = Standards.DIN_5480, 100, If(Mn <= 0.75, 64, If(Mn < 2, 100, 160)))
-        Return Math.Round(k * ToleranceUnit(D)) / 1000
+        Dim r As Integer = Range(D)
+        Return Math.Round(k * ToleranceUnit(Math.Sqrt(If(r = 0, 1, Bounds(r - 1)) * Bounds(r)))) / 1000
+    End Function
+    ''' <summary>ISO 4156 total tolerance T + λ = K·(i* + 4·i**), µm: i* on D, i** on the basic space width.</summary>
+    Private Function TotalIso(ByVal K As Double) As Double
+        Return K * (ToleranceUnit(Dp) + 4 * ToleranceUnit(Basic()))
     End Function
 
     ''' <summary>{TG, λ} in the part's units.</summary>
@@ -320,15 +319,15 @@ Public MustInherit Class Spline
             Dim lam As Double = Math.Round(fc * Math.Round((c(r, 2) * N + c(r, 3)) / 10000, 4), 4)
             Return {m + lam, lam}
         End If
-        ' ISO 4156: T + λ = K·(i* + 4·i**), i* on D, i** on the basic space width; λ = 0.6·√(Fp² + ff² + Fβ²).
-        Dim s As Double = Basic(True), K As Double, cls As Integer
+        ' ISO 4156: λ = 0.6·√(Fp² + ff² + Fβ²) from the class's total pitch, profile and helix deviations (µm).
+        Dim K As Double, cls As Integer
         If Standard = Standards.DIN_5480 Then
             K = {2.5, 4, 6.3, 10, 16, 25, 40, 63}(Tolerance_Grade - 5) : cls = 5
         Else
             cls = If(Standard = Standards.JIS_B_1603, Tolerance_Class_JIS, Tolerance_Class)
             K = {10, 16, 25, 40}(cls - 4)
         End If
-        Dim t As Double = K * (0.45 * Dp ^ (1 / 3) + 0.001 * Dp + 4 * (0.45 * s ^ (1 / 3) + 0.001 * s))
+        Dim t As Double = TotalIso(K)
         Dim q(,) As Double = {{2.5, 6.3, 1.6, 10, 0.8, 4}, {3.55, 9, 2.5, 16, 1, 5}, {5, 12.5, 4, 25, 1.25, 6.3}, {7.1, 18, 6.3, 40, 2, 10}}
         Dim j As Integer = cls - 4
         Dim Fp As Double = q(j, 0) * Math.Sqrt(Math.PI * Dp / 2) + q(j, 1)
@@ -407,8 +406,7 @@ Public MustInherit Class Spline
             r(9) = r(0) + 2 * r(10)
         Else
             ' ISO 4156: root diameters take the class 7 total tolerance, (40i* + 160i**)/tan α
-            Dim s As Double = Basic(True)
-            Dim t7 As Double = 40 * (0.45 * Dp ^ (1 / 3) + 0.001 * Dp + 4 * (0.45 * s ^ (1 / 3) + 0.001 * s)) / 1000 / ta
+            Dim t7 As Double = TotalIso(40) / 1000 / ta
             Dim kr As Double = {1.5, 1.5, 1.8, 1.4, 1.2}(Root_and_Fit)
             Dim esD As Double = If(es > 0, 0, es)
             r(10) = 0.1 * m
@@ -425,7 +423,7 @@ Public MustInherit Class Spline
     ''' <summary>The measuring pin: B92.1 30° 1.92/P over external and 1.728/P between internal teeth, else the pin touching the flanks at the pitch circle.</summary>
     Protected Function Pin(ByVal blnExt As Boolean) As Double
         If Inch AndAlso Root_and_Fit <= RootFits.Fillet_Root_Side_Fit_30 Then Return If(blnExt, 1.92, 1.728) * Mn
-        Dim a As Double = Alpha, t As Double = Basic(Not blnExt) / Dp
+        Dim a As Double = Alpha, t As Double = Basic() / Dp
         Dim d As Double = Db * If(blnExt, Math.Tan(a + Math.PI / N - t) - Math.Tan(a), Math.Tan(a) - Math.Tan(a - t))
         Return Math.Round(d, If(Inch, 4, 2))
     End Function
@@ -604,7 +602,7 @@ Public Class SplineExternal
 
     Public Property Spline_Gages_EXT As CADCreatingGoNoGo = CADCreatingGoNoGo.Creating_Model
     Public Property Deviation As Deviations = Deviations.f
-    Public Property Annotation As New AnnotationSplineExternal
+    Public ReadOnly Property Annotation As New AnnotationSplineExternal
 
     Public Sub New()
         Manufacturing_Method_DIN = ManufacturingMethods.Hobbing
@@ -670,12 +668,12 @@ Public Class SplineExternal
     End Property
     Public ReadOnly Property Tooth_Thickness_Basic As Double
         Get
-            Return Rd(Basic(False))
+            Return Rd(Basic())
         End Get
     End Property
     Private ReadOnly Property S(ByVal i As Integer) As Double
         Get
-            Dim t As Double() = Tol(), sv As Double = Basic(False) + Es
+            Dim t As Double() = Tol(), sv As Double = Basic() + Es
             Return {sv, sv - t(1), sv - t(0) + t(1), sv - t(0)}(i)
         End Get
     End Property
@@ -702,7 +700,7 @@ Public Class SplineExternal
     ''' <summary>Minimum effective space width of the mating internal (basic) less the maximum effective tooth thickness.</summary>
     Public ReadOnly Property Clearance_Effective_Minimum As Double
         Get
-            Return Rd(Basic(True) - S(0))
+            Return Rd(Basic() - S(0))
         End Get
     End Property
     Public ReadOnly Property Pin_Diameter As Double

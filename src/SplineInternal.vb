@@ -21,10 +21,10 @@ Public Class SplineInternal
     End Enum
 
     ''' <summary>Outside diameter of the hub blank; never less than the major diameter plus four modules.</summary>
-    Public dblBlankDiameter As Double = 2
+    Private dblBlankDiameter As Double = 2
     Public Property Spline_Gages_INT As CADCreatingGoNoGo = CADCreatingGoNoGo.Creating_Model
     Public Property Deviation As Deviations = Deviations.H
-    Public Property Annotation As New AnnotationSplineInternal
+    Public ReadOnly Property Annotation As New AnnotationSplineInternal
 
     Public Sub New()
         Manufacturing_Method_DIN = ManufacturingMethods.Broaching
@@ -90,12 +90,12 @@ Public Class SplineInternal
     End Property
     Public ReadOnly Property Space_Width_Basic As Double
         Get
-            Return Rd(Basic(True))
+            Return Rd(Basic())
         End Get
     End Property
     Private ReadOnly Property E(ByVal i As Integer) As Double
         Get
-            Dim t As Double() = Tol(), ev As Double = Basic(True) + Ei
+            Dim t As Double() = Tol(), ev As Double = Basic() + Ei
             Return {ev, ev + t(1), ev + t(0) - t(1), ev + t(0)}(i)
         End Get
     End Property

@@ -46,7 +46,7 @@ Public Class Sprocket
 
     Public Property strName As String = "Sprocket"
     Public Overrides Property Units As ciUnits = ciUnits.Inches
-    Public Property Annotation As New AnnotationSprocket
+    Public ReadOnly Property Annotation As New AnnotationSprocket
     ''' <summary>The value of Chain_Series.</summary>
     <Browsable(False)> Public Property intSeries As Integer
     ''' <summary>Cuts the teeth to a point: the topping curves meet on the tooth centre line.</summary>

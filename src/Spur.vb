@@ -159,7 +159,7 @@ Public Class Spur
     Public dblClearanceCoef As Double = 0.25
     Public dblFilletCoef As Double = 0.3
     Public dblAddModCoef, dblBacklash, dblToppingAdjustment, dblPinDiameter, dblClearanceAdditional, dblPitchDepthRack As Double
-    Public dblTipRadius, dblHobProtuberance, dblCrowningDrop As Double
+    Private dblTipRadius, dblHobProtuberance, dblCrowningDrop As Double
     Public sngShrinkageRate As Single
     Public intNumOfSketches As Integer = 5
     Public intDINGearToothQuality As Integer = 8
@@ -483,7 +483,7 @@ Public Class Spur
             Return Ha
         End Get
         Set(ByVal value As Double)
-            m_dblFree(0) = value
+            m_dblFree(0) = value + dblToppingAdjustment
         End Set
     End Property
     <Category("Free form"), DisplayName("Free_Form_Dedendum")>

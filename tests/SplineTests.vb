@@ -45,6 +45,11 @@ Public Class SplineTests
         Dim s As String = PartListing(e)
         Assert.Contains("""ToothCut""] circular count=24 ", s)
         Assert.Matches("^EXT 24T 16/32 .*CLASS 5 ANSI B92.1$", Prop(s, "Designation"))
+        ' B92.1 side fits mate at zero effective clearance: the 37.5° external's max effective tooth
+        ' thickness is the internal's min effective space width, (0.5π + 0.1)/P.
+        e.Root_and_Fit = RootFits.Fillet_Root_Side_Fit_37_5
+        Assert.Equal(0.1044, e.Tooth_Thickness_Effective_Maximum, 4)
+        Assert.Equal(0.0, e.Clearance_Effective_Minimum, 4)
     End Sub
 
     <Fact>
