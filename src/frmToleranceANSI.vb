@@ -240,17 +240,11 @@ Public Class frmToleranceANSI
         Dim dc2 As IntPtr = memoryGraphic.GetHdc
 
         ' Transfer Graphic. Cropped
-        Dim blnCopied As Boolean
-        Try
-            blnCopied = GDI32.BitBlt(dc2, 0, 0, Me.Width, Me.Height, dc1, -3, -21, GDI32.SRCCOPY)
-        Catch ex As Exception
-        End Try
+        GDI32.BitBlt(dc2, 0, 0, Me.Width, Me.Height, dc1, -3, -21, GDI32.SRCCOPY)
 
         'Release the device context
         frmGraphic.ReleaseHdc(dc1)
         memoryGraphic.ReleaseHdc(dc2)
-        ' Where gdi32 cannot copy the screen (Mono on Linux), the form draws itself into the image.
-        If Not blnCopied Then Me.DrawToBitmap(m_Image, New Rectangle(0, 0, Me.Width, Me.Height))
 
     End Sub
 

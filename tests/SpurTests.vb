@@ -161,6 +161,8 @@ Public Class SpurTests
             ' 40 T gear, d = 101.6 mm, A9: 0.9 FpT = 70 µm.
             frm.radGear.Checked = True
             Assert.Equal("0.00276", frm.txtRadialRunout.Text)
+            ' Capture copies the form's picture to the clipboard and says so.
+            Assert.Contains("saved to the clipboard", Answering("", DialogResult.OK, Sub() frm.btnClipboard.PerformClick()).Single)
         Finally
             For Each f As Form In Application.OpenForms.OfType(Of frmToleranceANSI).ToList : f.Close() : Next
             p.AGMA_Class = old(0) : p.Code_Tooth_Thickness = old(1) : g.AGMA_Class = old(2) : g.Code_Tooth_Thickness = old(3)
