@@ -601,14 +601,7 @@ Public Class Bevel
             Next
         End If
 
-        With sk.Pattern
-            .Name = "ToothPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
-            .Plane = PartFeaturesALL.PlanesCI.Front
-            .TeethToPattern = intNumberOfTeeth
-            .RepeatIncrement = 2 * PI / Max(1, intNumberOfTeeth)
-            .dblPatternRadius = q.D / 2
-        End With
+        sk.Pattern.SetCircular("ToothPattern", intNumberOfTeeth, q.D / 2)
         AddHubBore(sk, q.L)
         Return sk
     End Function

@@ -114,13 +114,7 @@ Public Class CycloidalSet
             .Depth2 = Thickness / 2
             .intSideSE = 2
         End With
-        With sk.Pattern
-            .Name = "PinPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
-            .TeethToPattern = Number_of_Pins
-            .RepeatIncrement = 2 * Math.PI / Number_of_Pins
-            .dblPatternRadius = Pitch_Diameter / 2
-        End With
+        sk.Pattern.SetCircular("PinPattern", Number_of_Pins, Pitch_Diameter / 2)
         Return sk
     End Function
 End Class

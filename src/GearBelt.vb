@@ -146,14 +146,7 @@ Public Class GearBelt
                 .Add(New LineCI(-wt, Rt, -bg / 2, Rb))
             End With
         End With
-        With sk.Pattern
-            .Name = "ToothPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
-            .Plane = PartFeaturesALL.PlanesCI.Front
-            .TeethToPattern = N
-            .RepeatIncrement = 2 * Math.PI / N
-            .dblPatternRadius = Diameter_Pitch / 2
-        End With
+        sk.Pattern.SetCircular("ToothPattern", N, Diameter_Pitch / 2)
         AddHubBore(sk, W)
         Return sk
     End Function

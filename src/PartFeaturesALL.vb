@@ -197,6 +197,15 @@ Public Class PatternCI
     Public TeethToPattern As Integer
     Public TeethToPatternGoNoGoSector As Integer
     Public dblPatternRadius As Double
+
+    ''' <summary>intCount copies spaced evenly round the axis at dblRadius.</summary>
+    Public Sub SetCircular(ByVal strName As String, ByVal intCount As Integer, ByVal dblRadius As Double)
+        Name = strName
+        PatternType = EntitiesCI.PatternType.Circular
+        TeethToPattern = intCount
+        RepeatIncrement = 2 * Math.PI / intCount
+        dblPatternRadius = dblRadius
+    End Sub
 End Class
 
 Public Class MirrorDoubleCI

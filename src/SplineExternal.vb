@@ -546,12 +546,9 @@ Public MustInherit Class Spline
             .Offset = -off
         End With
         With sk.Pattern
-            .Name = "ToothPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
+            .SetCircular("ToothPattern", N, Dp / 2)
             .TeethToPattern = If(intSector > 0, intSector, N)
             .TeethToPatternGoNoGoSector = intSector
-            .RepeatIncrement = 2 * Math.PI / N
-            .dblPatternRadius = Dp / 2
         End With
         If intSector > 0 Then
             Dim p As Double = 2 * Math.PI / N, a1 As Double = (intSector - 0.5) * p, a2 As Double = -p / 2

@@ -252,14 +252,7 @@ Public Class Sprocket
                 .Add(New ArcByCSECI(-c(0), c(1), -y(0), y(1), -x(0), x(1), 1))
             End With
         End With
-        With sk.Pattern
-            .Name = "ToothPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
-            .Plane = PartFeaturesALL.PlanesCI.Front
-            .TeethToPattern = N
-            .RepeatIncrement = 2 * Math.PI / N
-            .dblPatternRadius = Diameter_Pitch / 2
-        End With
+        sk.Pattern.SetCircular("ToothPattern", N, Diameter_Pitch / 2)
         AddHubBore(sk, W)
         Return sk
     End Function

@@ -1289,14 +1289,13 @@ Public Class Spur
             .SketchName = "AuxiliarySketch" & strName
             .Add(If(IsRack, CObj(New LineCI(0, 0, L, 0)), New ArcByCSECI(0, 0, D / 2, 0, -D / 2, 0, 1)))
         End With
-        With sk.Pattern
-            .Name = "TeethPattern" : .TeethToPattern = z
-            If IsRack Then
-                .PatternType = EntitiesCI.PatternType.Linear : .RepeatIncrement = dblCirclePitch / U
-            Else
-                .PatternType = EntitiesCI.PatternType.Circular : .RepeatIncrement = 2 * Math.PI / z : .dblPatternRadius = D / 2
-            End If
-        End With
+        If IsRack Then
+            With sk.Pattern
+                .Name = "TeethPattern" : .TeethToPattern = z : .PatternType = EntitiesCI.PatternType.Linear : .RepeatIncrement = dblCirclePitch / U
+            End With
+        Else
+            sk.Pattern.SetCircular("TeethPattern", z, D / 2)
+        End If
         If IsRack Then
             If blnHelix Then RackSpace(sc, dblCirclePitch / 2 * Math.Cos(Bt), Math.PI * Mn - Sn, An) Else RackSpace(sc, dblCirclePitch / 2, dblCirclePitch - St, At)
         Else

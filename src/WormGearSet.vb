@@ -564,13 +564,7 @@ Public Class WormGearSet
             End With
         End If
         If Wheel_Cut_Method = CutMethod.Cavity Then sk.WormWheelCutMethod = PartFeaturesALL.WormWheelCutType.Cavity
-        With sk.Pattern
-            .Name = "ToothPattern"
-            .PatternType = EntitiesCI.PatternType.Circular
-            .TeethToPattern = intNumberOfTeeth
-            .RepeatIncrement = 2 * Math.PI / intNumberOfTeeth
-            .dblPatternRadius = r2
-        End With
+        sk.Pattern.SetCircular("ToothPattern", intNumberOfTeeth, r2)
         AddHubBore(sk, 2 * h)
         Return sk
     End Function
