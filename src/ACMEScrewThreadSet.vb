@@ -35,12 +35,7 @@ Public Class ACMEScrewThreadSet
     Public Property Length_Nut As Double = 1.5
     Public Property Diameter_Nut_Blank As Double = 1.75
 
-    ' Part units per inch, the pitch P and the size D in inches.
-    Private ReadOnly Property u As Double
-        Get
-            Return If(Units = ciUnits.Inches, 1, 25.4)
-        End Get
-    End Property
+    ' The pitch P and the size D in inches.
     Private ReadOnly Property P As Double
         Get
             Return 1 / Pitch
@@ -48,12 +43,12 @@ Public Class ACMEScrewThreadSet
     End Property
     Private ReadOnly Property D As Double
         Get
-            Return Screw_Outside_Diameter / u
+            Return Screw_Outside_Diameter / UnitsPerInch
         End Get
     End Property
     ''' <summary>A limit in inches given in the part's units, rounded half up to 4 places (in) or 3 (mm).</summary>
     Private Function Lim(ByVal dblInches As Double) As Double
-        Return Math.Round(dblInches * u + 0.000000001, If(Units = ciUnits.Inches, 4, 3), MidpointRounding.AwayFromZero)
+        Return Math.Round(dblInches * UnitsPerInch + 0.000000001, If(Units = ciUnits.Inches, 4, 3), MidpointRounding.AwayFromZero)
     End Function
     ''' <summary>
     ''' B1.5 rounds to 4 places the allowance, the pitch diameter tolerance and each maximum limit before
@@ -252,7 +247,7 @@ Public Class ACMEScrewThreadSet
     Private Function Part(ByVal strSuffix As String, ByVal L As Double, ByVal ri As Double, ByVal ro As Double,
                           ByVal rp As Double, ByVal rr As Double, ByVal intSide As Integer) As PartFeaturesALL
         Dim sk As New PartFeaturesALL
-        Dim Pu As Double = u / Pitch
+        Dim Pu As Double = UnitsPerInch / Pitch
         Dim y As Double = L / 2
         sk.PartName = strName & strSuffix
         With sk.SketchRevolveBase

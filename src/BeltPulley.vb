@@ -50,15 +50,10 @@ Public Class BeltPulley
         dblBore(Me) = 1
     End Sub
 
-    Private ReadOnly Property U As Double
-        Get
-            Return If(Units = ciUnits.Inches, 1, 25.4)
-        End Get
-    End Property
     ' A value of the groove table (column i, deep groove column i + 1 where blnDeep), in part units.
     Private Function G(ByVal i As Integer, Optional ByVal blnDeep As Boolean = False) As Double
         Dim r As Integer = Array.IndexOf([Enum].GetValues(GetType(BeltSection)), Belt_Section)
-        Return m_Groove(r, i + If(blnDeep And Deep_Groove, 1, 0)) * U
+        Return m_Groove(r, i + If(blnDeep And Deep_Groove, 1, 0)) * UnitsPerInch
     End Function
 
     Public Property intNumberOfGrooves As Integer
@@ -89,7 +84,7 @@ Public Class BeltPulley
         Get
             Dim a() As Double = m_Angle(Array.IndexOf([Enum].GetValues(GetType(BeltSection)), Belt_Section))
             Dim i As Integer = 0
-            Do While i + 1 < a.Length AndAlso ReferenceDiameter / U > a(i + 1)
+            Do While i + 1 < a.Length AndAlso ReferenceDiameter / UnitsPerInch > a(i + 1)
                 i += 2
             Loop
             Return a(i)

@@ -290,12 +290,7 @@ Public Class Bevel
     ' The module in the part's units, and the inch in the part's units.
     Private ReadOnly Property mU As Double
         Get
-            Return InchU / dblDiametralPitch
-        End Get
-    End Property
-    Private ReadOnly Property InchU As Double
-        Get
-            Return If(Units = ciUnits.Inches, 1, 25.4)
+            Return UnitsPerInch / dblDiametralPitch
         End Get
     End Property
 
@@ -315,7 +310,7 @@ Public Class Bevel
         q.phi = dblPressureAngle * Deg2Rad
         q.psi = Spiral_Angle * Deg2Rad
         q.hk = 2 * dblAddendumCoef * mU
-        q.ht = q.hk + dblClearanceCoef * mU + If(m_Type = BevelType.Spiral, 0, 0.002 * InchU)
+        q.ht = q.hk + dblClearanceCoef * mU + If(m_Type = BevelType.Spiral, 0, 0.002 * UnitsPerInch)
         If m_Method = ManufacturingMethod.Generated_Profile_Shift Then
             q.a = q.hk / 2 + dblAddModCoef * mU
         Else

@@ -32,6 +32,12 @@ Public MustInherit Class HubBore
             Return If(Units = ciUnits.Inches, "in", "mm")
         End Get
     End Property
+    ''' <summary>The component's length units in one inch.</summary>
+    Protected ReadOnly Property UnitsPerInch As Double
+        Get
+            Return If(Units = ciUnits.Inches, 1, 25.4)
+        End Get
+    End Property
     ''' <summary>The Format$ pattern of the component's lengths.</summary>
     <Browsable(False)>
     Public ReadOnly Property strDecimals As String

@@ -59,12 +59,6 @@ Public Class Sprocket
         Me(1) = 0.75
     End Sub
 
-    ' Inches to the part's units.
-    Private ReadOnly Property U As Double
-        Get
-            Return If(Units = ciUnits.Inches, 1, 25.4)
-        End Get
-    End Property
     Private ReadOnly Property Row As Integer
         Get
             Return Array.IndexOf([Enum].GetValues(GetType(ChainNumber)), m_Chain)
@@ -91,13 +85,13 @@ Public Class Sprocket
     ''' <summary>The pitch the teeth take: the chain's, or twice it for a double-pitch chain. Setting a pitch picks its chain.</summary>
     Public Property Chain_Pitch As Double
         Get
-            Return (m_Chain \ 10) / 8 * U * If(Double_Pitch_Single_Duty, 2, 1)
+            Return (m_Chain \ 10) / 8 * UnitsPerInch * If(Double_Pitch_Single_Duty, 2, 1)
         End Get
         Set(ByVal value As Double)
-            Dim p As Double = (m_Chain \ 10) / 8 * U
+            Dim p As Double = (m_Chain \ 10) / 8 * UnitsPerInch
             If Math.Abs(value - p) < 0.000001 Or Math.Abs(value - 2 * p) < 0.000001 Then Exit Property
             For Each c As ChainNumber In [Enum].GetValues(GetType(ChainNumber))
-                If Math.Abs((c \ 10) / 8 * U - value) < 0.000001 Then Chain_Number = c
+                If Math.Abs((c \ 10) / 8 * UnitsPerInch - value) < 0.000001 Then Chain_Number = c
             Next
         End Set
     End Property
@@ -119,7 +113,7 @@ Public Class Sprocket
     End Property
     Public Property dblRollerDiameter As Double
         Get
-            Return If(m_dblRoller > 0, m_dblRoller, m_Dr(Row) * U)
+            Return If(m_dblRoller > 0, m_dblRoller, m_Dr(Row) * UnitsPerInch)
         End Get
         Set(ByVal value As Double)
             m_dblRoller = value
@@ -135,7 +129,7 @@ Public Class Sprocket
         Get
             If m_dblThickness > 0 Then Return m_dblThickness
             Dim k As Double = If(m_intStrands = 1, 0.93, If(m_intStrands <= 3, 0.9, 0.88))
-            Return (k * m_W(Row) - 0.006) * U
+            Return (k * m_W(Row) - 0.006) * UnitsPerInch
         End Get
         Set(ByVal value As Double)
             m_dblThickness = value
@@ -143,7 +137,7 @@ Public Class Sprocket
     End Property
     Private ReadOnly Property TransversePitch As Double
         Get
-            Return If(Chain_Series = ChainSeries.Heavy And m_PtH(Row) > 0, m_PtH(Row), m_Pt(Row)) * U
+            Return If(Chain_Series = ChainSeries.Heavy And m_PtH(Row) > 0, m_PtH(Row), m_Pt(Row)) * UnitsPerInch
         End Get
     End Property
     ''' <summary>The width over all strands' teeth.</summary>
@@ -164,11 +158,11 @@ Public Class Sprocket
     Private Sub ToothForm(ByRef ya As Double, ByRef R As Double, ByRef E As Double, ByRef F As Double, ByRef OD As Double,
                           ByRef c() As Double, ByRef b() As Double, ByRef x() As Double, ByRef y() As Double, ByRef z() As Double, ByRef blnPointed As Boolean)
         Dim N As Integer = m_intTeeth, P As Double = Chain_Pitch, Dr As Double = dblRollerDiameter, t As Double = Math.PI / N
-        Dim Ds As Double = 1.005 * Dr + 0.003 * U
+        Dim Ds As Double = 1.005 * Dr + 0.003 * UnitsPerInch
         Dim angA As Double = (35 + 60 / N) * Deg2Rad, angB As Double = (18 - 56 / N) * Deg2Rad
         R = Ds / 2
-        E = 1.3025 * Dr + 0.0015 * U
-        F = Dr * (0.8 * Math.Cos(angB) + 1.4 * Math.Cos((17 - 64 / N) * Deg2Rad) - 1.3025) - 0.0015 * U
+        E = 1.3025 * Dr + 0.0015 * UnitsPerInch
+        F = Dr * (0.8 * Math.Cos(angB) + 1.4 * Math.Cos((17 - 64 / N) * Deg2Rad) - 1.3025) - 0.0015 * UnitsPerInch
         ya = Diameter_Pitch / 2 + (Ds - Dr) / 2
         c = {-0.8 * Dr * Math.Cos(angA), ya + 0.8 * Dr * Math.Sin(angA)}
         b = {1.4 * Dr * Math.Cos(t), ya - 1.4 * Dr * Math.Sin(t)}
@@ -193,10 +187,10 @@ Public Class Sprocket
         Dim sk As New PartFeaturesALL
         Dim ya, R, E, F, OD As Double, c(1), b(1), x(1), y(1), z(1) As Double, blnPointed As Boolean
         ToothForm(ya, R, E, F, OD, c, b, x, y, z, blnPointed)
-        Dim N As Integer = m_intTeeth, P0 As Double = (m_Chain \ 10) / 8 * U, t As Double = Math.PI / N
+        Dim N As Integer = m_intTeeth, P0 As Double = (m_Chain \ 10) / 8 * UnitsPerInch, t As Double = Math.PI / N
         Dim Ro As Double = OD / 2, W As Double = Sprocket_Width, tw As Double = dblSprocketThickness
         Dim Rc As Double = Ro - 0.5 * P0, Ch As Double = 0.125 * P0
-        Dim Rg As Double = Math.Min((Chain_Pitch * (1 / Math.Tan(t) - 1) - 0.03 * U) / 2, Rc - 0.05 * P0)
+        Dim Rg As Double = Math.Min((Chain_Pitch * (1 / Math.Tan(t) - 1) - 0.03 * UnitsPerInch) / 2, Rc - 0.05 * P0)
         sk.PartName = strName
 
         Dim pts As New Collection

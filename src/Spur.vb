@@ -556,11 +556,6 @@ Public Class Spur
 #End Region
 
 #Region "Core"
-    Private ReadOnly Property U As Double
-        Get
-            Return If(m_Units = ciUnits.Inches, 1, 25.4)
-        End Get
-    End Property
     Private ReadOnly Property IsInternal As Boolean
         Get
             Return External_Internal_Rack = ExternalInternalRack.Internal
@@ -588,7 +583,7 @@ Public Class Spur
     End Property
     Private ReadOnly Property Mn As Double
         Get
-            Return U / dblNormalPitch
+            Return UnitsPerInch / dblNormalPitch
         End Get
     End Property
     Private ReadOnly Property Bt As Double
@@ -722,7 +717,7 @@ Public Class Spur
     <Browsable(False)>
     Public ReadOnly Property inch As Double
         Get
-            Return U
+            Return UnitsPerInch
         End Get
     End Property
     <Category("Geometry")>
@@ -966,7 +961,7 @@ Public Class Spur
 
 #Region "Tolerances"
     Private Function ToU(ByVal um As Double) As Double
-        Return um / 25400 * U
+        Return um / 25400 * UnitsPerInch
     End Function
     ' The grade of the A-class scale: the class itself, or 17 - Q for an AGMA 2000-A88 class.
     Private ReadOnly Property QA As Double
@@ -981,7 +976,7 @@ Public Class Spur
     ''' flank tooth-to-tooth K(4.3 + fp + Fa) and 12 single flank total Fp + that (ISO 1328-1:1995).
     ''' </summary>
     Private Function Iso(ByVal i As Integer, ByVal A As Double) As Double
-        Dim dm As Double = Math.Max(D, 2 * Mn) * 25.4 / U, m As Double = Mn * 25.4 / U, b As Double = dblFaceWidth * 25.4 / U
+        Dim dm As Double = Math.Max(D, 2 * Mn) * 25.4 / UnitsPerInch, m As Double = Mn * 25.4 / UnitsPerInch, b As Double = dblFaceWidth * 25.4 / UnitsPerInch
         Dim fHa As Double = 0.4 * m + 0.001 * dm + 4, ffa As Double = 0.55 * m + 5
         Dim fHb As Double = 0.05 * Math.Sqrt(dm) + 0.35 * Math.Sqrt(b) + 4, ffb As Double = 0.07 * Math.Sqrt(dm) + 0.45 * Math.Sqrt(b) + 4
         Dim Fpc As Double = 0.002 * dm + 0.55 * Math.Sqrt(dm) + 0.7 * m + 12, fpt As Double = 0.001 * dm + 0.4 * m + 5
@@ -1122,7 +1117,7 @@ Public Class Spur
     End Property
     Private ReadOnly Property DinColumn As Integer
         Get
-            Dim dm As Double = D * 25.4 / U
+            Dim dm As Double = D * 25.4 / UnitsPerInch
             Return m_DinDia.Count(Function(x) dm > x)
         End Get
     End Property
@@ -1291,7 +1286,7 @@ Public Class Spur
         End With
         If IsRack Then
             With sk.Pattern
-                .Name = "TeethPattern" : .TeethToPattern = z : .PatternType = EntitiesCI.PatternType.Linear : .RepeatIncrement = dblCirclePitch / U
+                .Name = "TeethPattern" : .TeethToPattern = z : .PatternType = EntitiesCI.PatternType.Linear : .RepeatIncrement = dblCirclePitch / UnitsPerInch
             End With
         Else
             sk.Pattern.SetCircular("TeethPattern", z, D / 2)

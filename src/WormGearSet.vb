@@ -131,16 +131,10 @@ Public Class WormGearSet
     End Property
 
 #Region "Geometry"
-    ' Component units per inch.
-    Private ReadOnly Property k As Double
-        Get
-            Return If(m_Units = ciUnits.Inches, 1, 25.4)
-        End Get
-    End Property
     ' The module of the Gear_System plane, in the component's units; depths and shifts are multiples of it.
     Private ReadOnly Property mS As Double
         Get
-            Return k / dblDiametralPitch
+            Return UnitsPerInch / dblDiametralPitch
         End Get
     End Property
     Private ReadOnly Property Lambda As Double
@@ -174,9 +168,9 @@ Public Class WormGearSet
         Get
             If Gear_Standard = GearStandard.AGMA_6022 Then
                 Dim p As Double = Math.PI * mS
-                Return If(p < 0.16 * k, 0.7003 * p + 0.002 * k, 0.6866 * p) - mS
+                Return If(p < 0.16 * UnitsPerInch, 0.7003 * p + 0.002 * UnitsPerInch, 0.6866 * p) - mS
             End If
-            Dim q As Double = Math.Pow(mS * 25.4 / k, 1 / 3) * k / 25.4
+            Dim q As Double = Math.Pow(mS * 25.4 / UnitsPerInch, 1 / 3) * UnitsPerInch / 25.4
             Select Case DIN_3972_Profile
                 Case DINProfile.Profile_I : Return 1.167 * mS
                 Case DINProfile.Profile_III : Return 1.25 * mS + 0.25 * q
@@ -211,10 +205,10 @@ Public Class WormGearSet
     ''' <summary>Axial (wheel transverse) diametral pitch; set, it keeps Gear_System's plane.</summary>
     Public Property Diametral_Pitch As Double
         Get
-            Return k / mx
+            Return UnitsPerInch / mx
         End Get
         Set(ByVal value As Double)
-            dblDiametralPitch = If(Gear_System = PitchSystem.Normal_Pitch, Math.Sqrt(value ^ 2 + (intThreads * k / dblWormPitchDiameter) ^ 2), value)
+            dblDiametralPitch = If(Gear_System = PitchSystem.Normal_Pitch, Math.Sqrt(value ^ 2 + (intThreads * UnitsPerInch / dblWormPitchDiameter) ^ 2), value)
         End Set
     End Property
     Public ReadOnly Property Diametral_Pitch_Normal As Double
@@ -278,7 +272,7 @@ Public Class WormGearSet
             Return px
         End Get
         Set(ByVal value As Double)
-            Diametral_Pitch = Math.PI * k / value
+            Diametral_Pitch = Math.PI * UnitsPerInch / value
         End Set
     End Property
     Public ReadOnly Property Lead_Gear As Double
