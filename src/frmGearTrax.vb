@@ -37,11 +37,57 @@ Public Class frmGearTrax
             objActivePosition = Nothing
             grdComponent.SelectedObject = objOptions
         End If
+        picScreen.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Paints the active component's tooth sketch (the one the DXF export writes), turned round the centre
+    ''' once per tooth that the part patterns, as DrawTeethDXF turns it, scaled to fit the box. Blank with the
+    ''' options picked, for the ACME set (no PartCAD) and for the kinds without that sketch.
+    ''' </summary>
+    Private Sub picScreen_Paint(sender As Object, e As PaintEventArgs) Handles picScreen.Paint
+        If objActiveComponent Is Nothing OrElse TypeOf objActiveComponent Is ACMEScrewThreadSet Then Exit Sub
+        Dim sk As PartFeaturesALL = objActiveComponent.PartCAD(objActivePosition, False)
+        Dim colEntities As Collection = sk.SketchExtrudeTooth.SketchCI.Entities
+        If colEntities Is Nothing Then Exit Sub
+        Dim colPaths As New List(Of PointF())
+        For Each objEntity As Object In colEntities
+            If TypeOf objEntity Is LineCI Then
+                colPaths.Add({New PointF(objEntity.Xs, objEntity.Ys), New PointF(objEntity.Xe, objEntity.Ye)})
+            ElseIf TypeOf objEntity Is ArcByCSECI Then
+                ' DXF arcs run counterclockwise from start to end; Direction 1 is that way, else the other.
+                Dim dblR As Double = Math.Sqrt((objEntity.Xs - objEntity.Xc) ^ 2 + (objEntity.Ys - objEntity.Yc) ^ 2)
+                Dim dblA0 As Double = Math.Atan2(objEntity.Ys - objEntity.Yc, objEntity.Xs - objEntity.Xc)
+                Dim dblSweep As Double = Math.Atan2(objEntity.Ye - objEntity.Yc, objEntity.Xe - objEntity.Xc) - dblA0
+                If objEntity.Direction = 1 Then
+                    If dblSweep <= 0 Then dblSweep += 2 * Math.PI
+                ElseIf dblSweep >= 0 Then
+                    dblSweep -= 2 * Math.PI
+                End If
+                colPaths.Add(Enumerable.Range(0, 9).Select(Function(i) New PointF(objEntity.Xc + dblR * Math.Cos(dblA0 + dblSweep * i / 8),
+                                                                                  objEntity.Yc + dblR * Math.Sin(dblA0 + dblSweep * i / 8))).ToArray)
+            End If
+        Next
+        Dim sngMax As Single = colPaths.SelectMany(Function(p) p).Select(Function(p) CSng(Math.Sqrt(p.X * p.X + p.Y * p.Y))).DefaultIfEmpty(0).Max
+        If sngMax = 0 Then Exit Sub
+        Dim sngScale As Single = (Math.Min(picScreen.Width, picScreen.Height) / 2 - 2) / sngMax
+        e.Graphics.TranslateTransform(picScreen.Width / 2, picScreen.Height / 2)
+        e.Graphics.ScaleTransform(sngScale, -sngScale)
+        Using penTooth As New Pen(Color.Black, 0)
+            Dim intCopies As Integer = Math.Max(1, sk.Pattern.TeethToPattern)
+            For intTooth As Integer = 1 To intCopies
+                For Each pts As PointF() In colPaths
+                    e.Graphics.DrawLines(penTooth, pts)
+                Next
+                e.Graphics.RotateTransform(360 / intCopies)
+            Next
+        End Using
     End Sub
 
     Private Sub grdComponent_PropertyValueChanged(s As Object, e As PropertyValueChangedEventArgs) Handles grdComponent.PropertyValueChanged
         RecalculateALL()
         grdComponent.Refresh()
+        picScreen.Refresh()
     End Sub
 
     ''' <summary>False, with a message, when no component is active.</summary>
