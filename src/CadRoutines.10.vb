@@ -4,7 +4,8 @@ Partial Module CadRoutines
 
     ''' <summary>
     ''' Draws the entities (LineCI, ArcByCSECI, CircleCI, BSplineCI) in a new profile on objRefPlane, or
-    ''' on the base plane Plane when objRefPlane is Nothing (Front for a plane that is not a base plane).
+    ''' on the base plane Plane when objRefPlane is Nothing (Front for a plane that is not a base plane),
+    ''' or into objRefPlane itself when it is an open sketch (a Profile).
     ''' Coordinates are turned clockwise by RotateRad and multiplied by Scale. Ends that meet are joined
     ''' with keypoint relations; blnOrigin also fixes every element where it lies about the part origin.
     ''' When AxisLine is given it is drawn and set as the axis of revolution, which comes back in objAxis.
@@ -15,7 +16,7 @@ Partial Module CadRoutines
                                ByVal AxisLine As LineCI, ByVal Scale As Double, ByVal RotateRad As Single, ByVal blnOrigin As Boolean) As SolidEdgePart.Profile
         If Entities Is Nothing OrElse Entities.Count = 0 Then Return Nothing
         If objRefPlane Is Nothing AndAlso (Plane < PartFeaturesALL.PlanesCI.Front OrElse Plane > PartFeaturesALL.PlanesCI.Right) Then Plane = PartFeaturesALL.PlanesCI.Front
-        Dim prof As Object = InsertNewSketch(objCadPart, Plane, objRefPlane)
+        Dim prof As Object = If(TypeOf objRefPlane Is Profile, objRefPlane, InsertNewSketch(objCadPart, Plane, objRefPlane))
         Dim c As Double = Math.Cos(RotateRad) * Scale, s As Double = Math.Sin(RotateRad) * Scale
         Dim P = Function(x As Double, y As Double) New Double() {x * c + y * s, y * c - x * s}
         ' Each end keypoint: element, keypoint index, x, y.

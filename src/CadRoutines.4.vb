@@ -270,10 +270,46 @@ Partial Module CadRoutines
     End Function
 
     ''' <summary>
-    ''' This only posts the status text and always returns 0.
+    ''' Draws the tooth sketch of the component at myAPorComp (an AssyPosition or a component) into the sketch
+    ''' open in the active part, as CreatePartInCad draws it (the helical tooth section when blnCreateWithHelix),
+    ''' naming the sketch strSketchNameOptional when one is given. A crowned spur's intOption 1 to intNumOfSketches
+    ''' is its section at that place along the face, thinned by the crown's drop there. Returns 0 when drawn, 5
+    ''' when there is no CAD, 2 when the active document is not a part, 1 when it has no open sketch, 3 when a
+    ''' crowned sketch is asked of a component that is not a spur.
     ''' </summary>
     Public Function CreateToothEntitiesOnly(ByVal myAPorComp As Object, ByVal intOption As Short, ByVal strSketchNameOptional As String, ByVal blnIsCrownedSpur As Boolean, ByVal blnCreateWithHelix As Boolean) As Short
         frmGearTrax.DrawStatusText("Creating tooth entities")
+
+        Dim myAP As AssyPosition = TryCast(myAPorComp, AssyPosition)
+        Dim S As Object = If(myAP Is Nothing, myAPorComp, myAP.objComponent)
+        objCAD = GetCAD()
+        If objCAD Is Nothing Then Return 5
+        Dim partModel As Object = objCAD.ActiveDocument
+        If Not TypeOf partModel Is SolidEdgePart.PartDocument Then Return 2
+        Dim objSketch As Object = GetOpenSketch(partModel)
+        If objSketch Is Nothing Then Return 1
+        If blnIsCrownedSpur And Not TypeOf S Is Spur Then Return 3
+
+        ' Sections 1 to intNumOfSketches run evenly from one face end to the other. At z from the face centre the
+        ' circular arc crown drops Crowning_Radius - Sqrt(Crowning_Radius^2 - z^2) (Crowning_Drop at the ends),
+        ' taken off each flank as added backlash while the tooth is computed.
+        Dim dblBacklash As Double
+        If blnIsCrownedSpur And intOption > 0 Then
+            With DirectCast(S, Spur)
+                Dim z As Double = If(.intNumOfSketches > 1, .dblFaceWidth * ((intOption - 1) / (.intNumOfSketches - 1) - 0.5), 0)
+                Dim Rc As Double = .Crowning_Radius
+                dblBacklash = .dblBacklash
+                If Rc > 0 Then .dblBacklash = dblBacklash + 2 * (Rc - Math.Sqrt(Rc * Rc - z * z))
+            End With
+        End If
+        Dim sk As PartFeaturesALL = S.PartCAD(myAP, False)
+        If blnIsCrownedSpur And intOption > 0 Then S.dblBacklash = dblBacklash
+
+        Dim sc As SketchCI = sk.SketchExtrudeTooth.SketchCI
+        If sc.Entities Is Nothing And blnCreateWithHelix Then sc = If(sk.HelicalGearTooth.CutName <> "", sk.HelicalGearTooth.SketchCI, sk.HelicalRackTooth.SketchCI)
+        ' Internal splines and internal spur gears fix their elements, as CreatePartInCad draws them.
+        Dim bolOrigin As Boolean = TypeOf S Is SplineInternal OrElse (TypeOf S Is Spur AndAlso S.External_Internal_Rack = Spur.ExternalInternalRack.Internal)
+        DrawSketch(partModel, sc.Entities, sc.Plane, objSketch, Nothing, strSketchNameOptional, Nothing, CadScale(S, CadUnits.ciM), 0, bolOrigin)
 
         CreateToothEntitiesOnly = 0
     End Function

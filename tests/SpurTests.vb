@@ -185,4 +185,53 @@ Public Class SpurTests
             RecalculateALL()
         End Try
     End Sub
+
+    ' Draws g's tooth (crowned section intOption) into a sketch open in a new part, names it "Open"; the saved listing.
+    Private Shared Function OpenSketchTooth(g As Spur, Optional intOption As Short = 0) As String
+        Dim doc As Object = GetCAD().Documents.Add("SolidEdge.PartDocument"), strFile As String = NewPath("open.par")
+        doc.Sketches.Add().Profiles.Add(doc.RefPlanes(3))
+        Assert.Equal(0S, CreateToothEntitiesOnly(New AssyPosition With {.objComponent = g}, intOption, "Open", intOption > 0, True))
+        doc.SaveAs(strFile)
+        Return File.ReadAllText(strFile)
+    End Function
+
+    <Fact>
+    Public Sub ToothSketchDrawsThePartsToothIntoTheOpenSketch()
+        Dim g As New Spur With {.intNumberOfTeeth = 23}, s As String = OpenSketchTooth(g), p As String = PartListing(g)
+        Dim strTooth As String = Regex.Match(p, "ExtrudedCutout ""[^""]*"" model \d+ profiles \[Profile ""([^""]+)""").Groups(1).Value
+        Assert.Equal(Regex.Match(p, "Sketch \d+ """ & strTooth & """ .*elements=(\d+)").Groups(1).Value, Regex.Match(s, "Sketch 1 ""Open"" .*elements=(\d+)").Groups(1).Value)
+        ' A flank point near r = 1.2 lies on the involute: angle from the space centre π/z - s/d + inv αr - inv α.
+        Dim a As Double = 20 * Math.PI / 180, rb As Double = 1.15 * Math.Cos(a), n As Integer
+        For Each v As Match In Regex.Matches(s, "(?m)^  Line2d \d+ \((\S+), (\S+)\)")
+            Dim x As Double = Val(v.Groups(1).Value) / 0.0254, y As Double = Val(v.Groups(2).Value) / 0.0254, b As Double = Math.Acos(rb / Math.Sqrt(x * x + y * y))
+            If x <= 0 OrElse Math.Abs(Math.Sqrt(x * x + y * y) - 1.2) > 0.01 Then Continue For
+            Assert.Equal(Math.PI / 23 - Math.PI / 20 / 2.3 + Math.Tan(b) - b - Math.Tan(a) + a, Math.Atan2(x, y), 6)
+            n += 1
+        Next
+        Assert.InRange(n, 1, 9)
+    End Sub
+
+    <Fact>
+    Public Sub ToothSketchNeedsAnOpenSketchInAPartAndCrownsOnlySpurs()
+        Dim ap As New AssyPosition With {.objComponent = New Spur}
+        Dim doc As Object = GetCAD().Documents.Add("SolidEdge.PartDocument")
+        Assert.Equal(1S, CreateToothEntitiesOnly(ap, 0, "", False, True))
+        doc.Sketches.Add().Profiles.Add(doc.RefPlanes(3))
+        Assert.Equal(3S, CreateToothEntitiesOnly(objSprocket01, 1, "", True, True))
+        GetCAD().Documents.Add("SolidEdge.DraftDocument")
+        Assert.Equal(2S, CreateToothEntitiesOnly(ap, 0, "", False, True))
+    End Sub
+
+    <Fact>
+    Public Sub CrownedSectionIsThinnedByTheDropWhereItLies()
+        ' Five sections over the face: section 1 at a face end drops 0.01 on each flank, so its flanks turn 2(0.01)/d
+        ' = 0.01 rad further; section 3 at the face centre does not drop.
+        Dim g As New Spur With {.Crowning_Type = CrowningType.Circular_Arc, .Crowning_Drop = 0.01}, th(3) As Double
+        For Each i As Short In {0, 1, 3}
+            Dim m As Match = Regex.Match(OpenSketchTooth(g, i), "Line2d 1 \((\S+), (\S+)\)")
+            th(i) = Math.Atan2(Val(m.Groups(1).Value), Val(m.Groups(2).Value))
+        Next
+        Assert.Equal(0.01, th(1) - th(0), 6)
+        Assert.Equal(th(0), th(3), 9)
+    End Sub
 End Class
