@@ -441,6 +441,13 @@ Partial Module CadRoutines
 
     End Function
     Public Function CloseCadDoc(ByVal objCad As Object, ByVal strName As String) As Boolean
-        Return False
+        ' Every open document of that name is closed; False when none is open.
+        Dim objDocs As SolidEdgeFramework.Documents = objCad.Documents
+        For i As Integer = objDocs.Count To 1 Step -1
+            If String.Equals(objDocs.Item(i).Name, strName, StringComparison.OrdinalIgnoreCase) Then
+                objDocs.Item(i).Close(False)
+                CloseCadDoc = True
+            End If
+        Next
     End Function
 End Module

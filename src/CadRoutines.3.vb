@@ -193,7 +193,7 @@ Partial Module CadRoutines
 
             Call CavityCutTheWheelRev1(Default1.objCadAssy, .dblCenterDistance * dblScale, .dblPitchDiameter * dblScale, intInvolutePrecision, dblGearOD, strName, "Cutter", .intNumberOfTeeth, .intThreads, .dblAdvancedTweek, .Direction_Gear)
 
-            Call CloseCadDoc(objCAD, "InterimAssy.SLDASM")
+            Call CloseCadDoc(objCAD, "InterimAssy.asm")
             Call CloseCadDoc(objCAD, "Cutter" & Default1.strPartExtension)
         End With
         ' Every path returns Nothing, so callers cannot use the result to detect success.

@@ -106,14 +106,88 @@ Partial Module CadRoutines
 
         frmCurrent.DrawStatusText("Cavity cutting the wheel")
 
+        Dim objAssyDoc As SolidEdgeAssembly.AssemblyDocument = objAssy
+
+        ' The roll runs the wheel lead along the pitch circle, so the hob starts half of it back.
+        AddCadWormCutterMatesRev1(objAssy, dblPitchDiameterMeters, dblCDMeters, -dblWheelLeadMeters / 2, CutterName, 1, Direction)
+
+        Dim occWheel As SolidEdgeAssembly.Occurrence = Nothing
+        Dim occCutter As SolidEdgeAssembly.Occurrence = Nothing
+        For Each objOcc As SolidEdgeAssembly.Occurrence In objAssyDoc.Occurrences
+            Dim strFile As String = New FileInfo(objOcc.OccurrenceFileName).Name
+            If strFile = WheelName & Default1.strPartExtension Then occWheel = objOcc
+            If strFile = CutterName & Default1.strPartExtension Then occCutter = objOcc
+        Next
+        If occWheel Is Nothing Or occCutter Is Nothing Then Exit Sub
+
+        Dim objWheel As SolidEdgePart.PartDocument = occWheel.OccurrenceDocument
+        ' Each step turns the wheel (about the assembly's z) by its share of the roll, and the hob (about
+        ' its axis along x at -dblCDMeters) by that times teeth over threads, the way that carries its
+        ' thread along with the wheel's pitch circle: against the wheel for a right hand hob.
+        Dim dblWheelStep As Double = dblWheelLeadMeters / (dblPitchDiameterMeters / 2) / intNumberOfCuts
+        Dim dblHobStep As Double = dblWheelStep * intTeeth / intThreads
+        If Direction = WormGearSet.Direction.Right_Hand Then dblHobStep = -dblHobStep
+
+        ' myTweek turns the hob (degrees) before the first cut, to set its thread against the blank.
+        occCutter.Rotate(0, -dblCDMeters, 0, 1, -dblCDMeters, 0, myTweek * Math.PI / 180)
+        For intCut As Short = 1 To intNumberOfCuts
+            occWheel.Rotate(0, 0, 0, 0, 0, 1, dblWheelStep)
+            occCutter.Rotate(0, -dblCDMeters, 0, 1, -dblCDMeters, 0, dblHobStep)
+            objWheel.Models.Item(1).Cavities.Add(occCutter, occWheel)
+        Next
+
+        RenameCavityRev1(objWheel)
+        SaveCadPart(objWheel, occWheel.OccurrenceFileName)
+
     End Sub
 
+    ''' <summary>Names the part's cavity cuts ToothCavity1, ToothCavity2, … in the order cut; returns how many.</summary>
     Public Function RenameCavityRev1(ByVal objPart As Object)
 
+        Dim objCavities As SolidEdgePart.Cavities = objPart.Models.Item(1).Cavities
+        For i As Integer = 1 To objCavities.Count
+            objCavities.Item(i).Name = "ToothCavity" & i
+        Next
+        Return objCavities.Count
+
     End Function
+    ''' <summary>
+    ''' Places the hob from its file (saved by CreateAdvanceWormGearRev1 as "\" & strCutter) with its axis
+    ''' along the assembly's x, dblCDMeters from the wheel's axis on the side of the wheel's throat, and
+    ''' dblBaseLineDistMeters along its axis; holds it on the wheel's mid plane instead of its ground, and
+    ''' turns the wheel (the first occurrence) back as far round its pitch circle as the hob is set back.
+    ''' </summary>
     Public Sub AddCadWormCutterMatesRev1(ByVal objAssy As Object, ByVal dblPitchDiaMeters As Double, ByVal dblCDMeters As Double,
                                          ByVal dblBaseLineDistMeters As Double, ByVal strCutter As String, ByVal intInstance As Short,
                                             ByVal Direction As WormGearSet.Direction)
+
+        Dim objAssyDoc As SolidEdgeAssembly.AssemblyDocument = objAssy
+        Dim dblPreConsts(5) As Double
+        Dim dblPostConsts(5) As Double
+
+        AddToAssemblyComponentSE(GetCAD(), objAssyDoc, "\" & strCutter & Default1.strPartExtension, "Default", dblBaseLineDistMeters, -dblCDMeters, 0, 0, Math.PI / 2, 0, 0, "Z"c)
+        UnfixPartCad(objAssyDoc, strCutter)
+
+        Dim objWheel As SolidEdgeAssembly.Occurrence = objAssyDoc.Occurrences.Item(1)
+        Dim objCutter As SolidEdgeAssembly.Occurrence = Nothing
+        Dim intFound As Short = 0
+        For Each objOcc As SolidEdgeAssembly.Occurrence In objAssyDoc.Occurrences
+            If New FileInfo(objOcc.OccurrenceFileName).Name = strCutter & Default1.strPartExtension Then
+                intFound += 1
+                If intFound = intInstance Then
+                    objCutter = objOcc
+                    Exit For
+                End If
+            End If
+        Next
+        If objCutter Is Nothing Then Exit Sub
+
+        ' The wheel's Front plane is its mid plane; the hob's Right plane holds its axis.
+        Dim objReference1 As Object = objAssyDoc.CreateReference(objWheel, objWheel.OccurrenceDocument.RefPlanes.Item(3))
+        Dim objReference2 As Object = objAssyDoc.CreateReference(objCutter, objCutter.OccurrenceDocument.RefPlanes.Item(2))
+        objAssyDoc.Relations3d.AddPlanar(objReference1, objReference2, True, dblPreConsts, dblPostConsts)
+
+        objWheel.Rotate(0, 0, 0, 0, 0, 1, dblBaseLineDistMeters / (dblPitchDiaMeters / 2))
 
     End Sub
 

@@ -34,10 +34,11 @@ Public Class WormGearSet
         Axial_Pitch = 0
         Normal_Pitch = 1
     End Enum
-    ''' <summary>Single: the wheel is throated around the worm. Non: a cylindrical (helical) wheel.</summary>
+    ''' <summary>Single: the wheel is throated around the worm. Non: a cylindrical (helical) wheel. Double: the worm is throated around the wheel too.</summary>
     Public Enum EnvelopingSystem
         Single_Enveloping = 0
         Non_Enveloping = 1
+        Double_Enveloping = 2
     End Enum
     ''' <summary>DIN 3972 tool reference profiles: tool addendum 1.167m, 1.25m, 1.25m + 0.25∛m, 1.25m + 0.6∛m.</summary>
     Public Enum DINProfile
@@ -100,7 +101,7 @@ Public Class WormGearSet
     Public Property dblWormBore As Double = 0.5
     Public Property dblWormBoreChamfer As Double = 0.02
     Public Property Keyway_Worm As Boolean
-    ''' <summary>The adjustment passed to the cavity cut as its myTweek.</summary>
+    ''' <summary>The cavity cut's myTweek: the hob's turn before the first cut, degrees.</summary>
     Public Property dblAdvancedTweek As Double
     ''' <summary>True: Pin_Diameter is the best wire for the thread.</summary>
     Public Property blnUseAutoPin As Boolean = True
@@ -484,7 +485,7 @@ Public Class WormGearSet
     Public Function PartCADGear(Optional ByVal myAP As AssyPosition = Nothing) As PartFeaturesALL
         Return Wheel(True)
     End Function
-    ''' <summary>The worm: a revolved body with the thread space cut along its helix.</summary>
+    ''' <summary>The worm: a revolved body with the thread space cut along its helix (double enveloping: swept along guide curves).</summary>
     Public Function PartCADworm() As PartFeaturesALL
         Return Threaded(False)
     End Function
@@ -606,7 +607,16 @@ Public Class WormGearSet
             .Name = If(blnHob, "CutterBody", "WormBody")
             .SketchCI.SketchName = .Name & "Sketch"
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
-            Poly(.SketchCI, {0, -L / 2, rTip, -L / 2, rTip, L / 2, 0, L / 2})
+            If Enveloping_System = EnvelopingSystem.Double_Enveloping Then
+                ' An hourglass: the tips follow a circle about the wheel's centre, split at the throat.
+                Dim a As Double = dblCenterDistance, xe As Double = a - Math.Sqrt(Math.Max(0, (a - rTip) ^ 2 - (L / 2) ^ 2))
+                .SketchCI.Add(New LineCI(0, -L / 2, xe, -L / 2))
+                .SketchCI.Add(New ArcByCSECI(a, 0, rTip, 0, xe, -L / 2, 1))
+                .SketchCI.Add(New ArcByCSECI(a, 0, xe, L / 2, rTip, 0, 1))
+                Poly(.SketchCI, {xe, L / 2, 0, L / 2, 0, -L / 2}, False)
+            Else
+                Poly(.SketchCI, {0, -L / 2, rTip, -L / 2, rTip, L / 2, 0, L / 2})
+            End If
         End With
         With sk.WormHelix
             .SketchCI = Groove(t, rTip, If(blnHob, 0, Fillet_Radius))
@@ -619,6 +629,11 @@ Public Class WormGearSet
             .dblPlaneOffset = L / 2 + px
             .Clockwise = Direction_Gear = Direction.Right_Hand
         End With
+        If Enveloping_System = EnvelopingSystem.Double_Enveloping Then
+            ' No helix: the thread is swept along its guide curves instead.
+            sk.WormHelix = New HelixCI
+            GuideCurves(sk, t, rTip, L)
+        End If
         ' The worm's own bore, chamfer and keyway, and no hubs.
         Dim b As Double = dblBore(Me), c As Double = dblBoreChamfer, kw As Boolean = Keyway
         Dim p1 As Double = dblHubProjectionSide(1), p2 As Double = dblHubProjectionSide(2)
@@ -632,6 +647,34 @@ Public Class WormGearSet
         End Try
         Return sk
     End Function
+
+    ''' <summary>
+    ''' The double-enveloping thread: the four corners of the thread space in the axial section (root and
+    ''' past the tip, each flank as in Groove) carried round the wheel's pitch circle. At a wheel turn tau
+    ''' the worm has turned tau·z2/z1, so in the worm each corner runs along the thread that wraps the
+    ''' wheel, from end to end of the worm. Points are (x, y) radial and z axial, twelve to a worm turn;
+    ''' the threads are patterned about the axis.
+    ''' </summary>
+    Private Sub GuideCurves(ByVal sk As PartFeaturesALL, ByVal t As Double, ByVal rTip As Double, ByVal L As Double)
+        Dim a As Double = dblCenterDistance, r1 As Double = dblWormPitchDiameter / 2
+        Dim hw As Func(Of Double, Double) = Function(x) (px - t) / 2 + (x - r1) * Math.Tan(AlphaX)
+        Dim xr() As Double = {r1 - Dedendum_Worm, rTip + mx}
+        Dim tmax As Double = Math.Asin(Math.Min(1, L / 2 / (a - xr(1)))) + hw(xr(1)) / (a - xr(1))
+        Dim n As Integer = CInt(tmax * intNumberOfTeeth / intThreads / Math.PI * 12) + 2
+        ' Turning back about the axis as it advances makes the thread right hand in the part (y and z swap).
+        Dim s As Integer = If(Direction_Gear = Direction.Right_Hand, -1, 1)
+        sk.GuideCurveSet.Name = "ThreadGuideCurves"
+        Dim col() As Collection = {sk.GuideCurveSet.GuideCurve1, sk.GuideCurveSet.GuideCurve2, sk.GuideCurveSet.GuideCurve3, sk.GuideCurveSet.GuideCurve4}
+        For c As Integer = 0 To 3
+            Dim rho As Double = a - xr(c \ 2), d As Double = If(c Mod 2 = 0, -1, 1) * hw(xr(c \ 2)) / rho
+            For i As Integer = 0 To n - 1
+                Dim tau As Double = tmax * (2 * i / (n - 1) - 1), phi As Double = s * tau * intNumberOfTeeth / intThreads
+                Dim x As Double = a - rho * Math.Cos(tau + d)
+                col(c).Add(New Double() {x * Math.Cos(phi), x * Math.Sin(phi), rho * Math.Sin(tau + d)})
+            Next
+        Next
+        sk.Pattern.SetCircular("ThreadPattern", intThreads, r1)
+    End Sub
 
     ''' <summary>
     ''' The thread space in the axial section (Top plane, x radial, y axial), centred on y = 0: straight

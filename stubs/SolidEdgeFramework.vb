@@ -74,6 +74,19 @@ Namespace SolidEdgeFramework
             Active = d
             Return d
         End Function
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        ''' <summary>The open document at that 1-based number.</summary>
+        Default Public ReadOnly Property Item(Index As Integer) As SolidEdgeDocument
+            Get
+                Return List(Index - 1)
+            End Get
+        End Property
     End Class
 
     ''' <summary>What every document has: name, units, custom properties, the open sketch, and SaveAs.</summary>
@@ -100,6 +113,19 @@ Namespace SolidEdgeFramework
 
         Friend Sub SetFile(p As String)
             m_Name = System.IO.Path.GetFileName(p)
+        End Sub
+
+        ''' <summary>The file name it was saved under, else the name it was made with.</summary>
+        Public ReadOnly Property Name As String
+            Get
+                Return m_Name
+            End Get
+        End Property
+
+        ''' <summary>Closes the document (what was saved stays saved); the newest one left becomes active.</summary>
+        Public Sub Close(Optional SaveChanges As Object = Nothing)
+            If Not App.Documents.List.Remove(Me) Then Throw New InvalidOperationException("The document is not open.")
+            If App.Documents.Active Is Me Then App.Documents.Active = App.Documents.List.LastOrDefault()
         End Sub
 
         Public ReadOnly Property UnitsOfMeasure As New UnitsOfMeasure

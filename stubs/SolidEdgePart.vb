@@ -376,6 +376,7 @@ Namespace SolidEdgePart
         Public ReadOnly Property HelixCutouts As New HelixCutouts With {.M = Me}
         Public ReadOnly Property Patterns As New Patterns With {.M = Me}
         Public ReadOnly Property MirrorCopies As New MirrorCopies With {.M = Me}
+        Public ReadOnly Property Cavities As New Cavities With {.M = Me}
 
         ''' <summary>The faces of the model's extruded and revolved features.</summary>
         Public ReadOnly Property Body As Body
@@ -656,6 +657,30 @@ Namespace SolidEdgePart
             f.Refs.AddRange(Model.Need(Of PartFeature)(FeatureArray, "feature", 1).Take(NumberOfFeatures))
             f.Refs.Add(Model.Need(Of RefPlane)(MirrorPlane, "plane", 1)(0))
             Return M.Put(Me, f, Nothing, 0)
+        End Function
+    End Class
+
+    ''' <summary>A cut of this part by another part's body, placed as the tool's occurrence stands to this part's occurrence.</summary>
+    Public Class Cavity
+        Inherits PartFeature
+    End Class
+
+    Public Class Cavities
+        Inherits ItemList(Of Cavity)
+        Friend M As Model
+        ''' <summary>Cuts the body of the Tool occurrence's part out of this part, placed in the Target occurrence (of this part).</summary>
+        Public Function Add(Tool As Object, Target As Object) As Cavity
+            Dim t = TryCast(Tool, SolidEdgeAssembly.Occurrence), w = TryCast(Target, SolidEdgeAssembly.Occurrence)
+            If t Is Nothing OrElse w Is Nothing OrElse w.OccurrenceDocument IsNot M.Doc Then Throw New ArgumentException("Needs the tool's occurrence and an occurrence of this part.")
+            If DirectCast(t.OccurrenceDocument, PartDocument).Models.Count = 0 Then Throw New ArgumentException("The tool part has no body.")
+            ' The tool's origin and axes in this part's coordinates.
+            Dim q As New List(Of String) From {"origin=" & Listing.P(Enumerable.Range(0, 3).Select(Function(j) Vec.Dot(Vec.Subt(t.T, w.T), w.Axes(j))).ToArray())}
+            For i As Integer = 0 To 2
+                q.Add("xyz"(i) & "=" & Listing.P(Enumerable.Range(0, 3).Select(Function(j) Vec.Dot(t.Axes(i), w.Axes(j))).ToArray()))
+            Next
+            Dim f As New Cavity
+            f.Refs.Add(t)
+            Return M.Put(Me, f, Nothing, 0, q.ToArray())
         End Function
     End Class
 

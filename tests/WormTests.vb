@@ -115,4 +115,62 @@ Public Class WormTests
             objGearTeq.EnableGearTrax(True)
         End Try
     End Sub
+    <Fact>
+    Public Sub CavityPathCutsTheWheelStepByStepTurningTheHobByTheRatio()
+        ' The issue's set: 36 teeth, 2 threads; Medium precision gives 15 cuts.
+        Dim w As New WormGearSet With {.intNumberOfTeeth = 36, .intThreads = 2, .Wheel_Cut_Method = WormGearSet.CutMethod.Cavity}
+        Dim strTemplate As String = NewPath("template.asm")
+        File.WriteAllText(strTemplate, "")
+        Dim strSaved As String = objOptions.Template_File_for_Assembly
+        Try
+            objOptions.Template_File_for_Assembly = strTemplate
+            CreateAdvanceWormGearRev1(w, Nothing, "", Path.GetDirectoryName(strTemplate))
+            Dim s As String = File.ReadAllText(Path.Combine(Path.GetDirectoryName(strTemplate), "Worm01_wheel.par"))
+            Dim n As Double() = Nothing, psi0, phi0 As Double
+            Dim cuts As MatchCollection = Regex.Matches(s, "(?m)^Feature \d+ Cavity ""ToothCavity\d+"" .*refs \[Occurrence ""Cutter.par:1""\] origin=(\(.*\)) x=(\(.*\)) y=(\(.*\)) z=")
+            Assert.Equal(15, cuts.Count)
+            For i As Integer = 0 To cuts.Count - 1
+                ' The hob's origin and axes in the wheel (whose axis is y): its orbit about the wheel's axis,
+                ' and its own turn about its axis, measured from the wheel's axis.
+                Dim cut As Match = cuts(i)
+                n = String.Join(",", {1, 2, 3}.Select(Function(g) cut.Groups(g).Value.Trim("("c, ")"c))).Split(","c).Select(Function(v) Double.Parse(v, CultureInfo.InvariantCulture)).ToArray
+                Dim psi As Double = Math.Atan2(n(2), n(0)), phi As Double = Math.Atan2(n(5) * n(6) - n(3) * n(8), n(4))
+                ' A right hand hob turns against the wheel, 36 / 2 times as far.
+                If i > 0 Then Assert.Equal(-18, Math.IEEERemainder(phi - phi0, 2 * Math.PI) / Math.IEEERemainder(psi - psi0, 2 * Math.PI), 4)
+                psi0 = psi : phi0 = phi
+            Next
+            Dim docs As SolidEdgeFramework.Documents = GetCAD().Documents
+            Assert.DoesNotContain(Enumerable.Range(1, docs.Count).Select(Function(i) docs.Item(i).Name), Function(d) d = "Cutter.par" Or d = "InterimAssy.asm")
+        Finally
+            objOptions.Template_File_for_Assembly = strSaved
+            objCadAssy = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CavityCutStopsWithAMessageWhenTheAssemblyTemplateIsEmpty()
+        Dim strDir As String = Path.GetDirectoryName(NewPath("x"))
+        Dim strSaved As String = objOptions.Template_File_for_Assembly
+        Try
+            objOptions.Template_File_for_Assembly = ""
+            Dim colTexts As List(Of String) = Answering("", DialogResult.OK, Sub() CreateAdvanceWormGearRev1(New WormGearSet With {.Wheel_Cut_Method = WormGearSet.CutMethod.Cavity}, Nothing, "", strDir))
+            Assert.Equal({"Template for the assembly is empty. Specify a template in the GearTrax Options tab.", "GearTraxSE was Not able to start the assembly."}, colTexts)
+            Assert.DoesNotContain("ToothCavity", File.ReadAllText(Path.Combine(strDir, "Worm01_wheel.par")))
+        Finally
+            objOptions.Template_File_for_Assembly = strSaved
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DoubleEnvelopingWormSweepsItsThreadAlongGuideCurvesAndPatternsIt()
+        Dim s As String = PartListing(New WormGearSet With {.Enveloping_System = WormGearSet.EnvelopingSystem.Double_Enveloping, .intThreads = 2}, 2)
+        For Each c As String In {"Curve01", "Curve02", "Curve03"}
+            Assert.Matches("KeyPointCurve \d+ """ & c & """ .* on Edge", s)
+        Next
+        Dim m As Match = Regex.Match(s, "SweptCutout ""SweptCutTooth"" model 1 profiles \[Profile ""(\w+)""\] refs \[KeyPointCurve ""Curve01"", KeyPointCurve ""Curve02"", KeyPointCurve ""Curve03""\]")
+        Assert.True(m.Success)
+        Assert.Matches("(?m)^Sketch \d+ """ & m.Groups(1).Value & """ on RefPlane .* elements=4", s)
+        Assert.Matches("Pattern ""ThreadPattern"" .*refs \[SweptCutout ""SweptCutTooth""\] circular count=2 ", s)
+        Assert.DoesNotContain("HelixCutout", s)
+    End Sub
 End Class
