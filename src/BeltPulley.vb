@@ -117,7 +117,7 @@ Public Class BeltPulley
         pts.Add(New Double() {0, W / 2})
         With sk.SketchRevolveBase
             .Name = "Sheave"
-            .SketchCI.SketchName = "SketchRevolve"
+            .SketchCI.SketchName = "SketchRevolve" & strName
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
             For i As Integer = 1 To pts.Count
                 Dim p1() As Double = pts(i), p2() As Double = pts(i Mod pts.Count + 1)

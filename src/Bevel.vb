@@ -517,7 +517,7 @@ Public Class Bevel
         Dim Y0 As Double = zB - q.L / 2
         With sk.SketchRevolveBase
             .Name = "BevelBlank"
-            .SketchCI.SketchName = "SketchRevolve"
+            .SketchCI.SketchName = "SketchRevolve" & strName
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
             For i As Integer = 0 To 6
                 Dim j As Integer = (i + 1) Mod 7
@@ -596,7 +596,7 @@ Public Class Bevel
             Next
         End If
 
-        sk.Pattern.SetCircular("ToothPattern", intNumberOfTeeth, q.D / 2)
+        sk.Pattern.SetCircular("Pattern" & strName, intNumberOfTeeth, q.D / 2)
         AddHubBore(sk, q.L)
         Return sk
     End Function

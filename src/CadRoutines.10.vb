@@ -8,14 +8,16 @@ Partial Module CadRoutines
     ''' Coordinates are turned clockwise by RotateRad and multiplied by Scale. Ends that meet are joined
     ''' with keypoint relations; blnOrigin also fixes every element where it lies about the part origin.
     ''' When AxisLine is given it is drawn and set as the axis of revolution, which comes back in objAxis.
-    ''' Returns Nothing, leaving objAxis untouched, when there are no entities.
+    ''' Returns Nothing, leaving objAxis untouched, when there are no entities. Given objSketch, the
+    ''' entities are drawn into that sketch instead of a new one.
     ''' </summary>
     Public Function DrawSketch(ByVal objCadPart As Object, ByVal Entities As Collection, ByVal Plane As PartFeaturesALL.PlanesCI,
                                ByVal objRefPlane As Object, ByRef objAxis As Object, ByVal SketchName As String,
-                               ByVal AxisLine As LineCI, ByVal Scale As Double, ByVal RotateRad As Single, ByVal blnOrigin As Boolean) As SolidEdgePart.Profile
+                               ByVal AxisLine As LineCI, ByVal Scale As Double, ByVal RotateRad As Single, ByVal blnOrigin As Boolean,
+                               Optional ByVal objSketch As Object = Nothing) As SolidEdgePart.Profile
         If Entities Is Nothing OrElse Entities.Count = 0 Then Return Nothing
         If objRefPlane Is Nothing AndAlso (Plane < PartFeaturesALL.PlanesCI.Front OrElse Plane > PartFeaturesALL.PlanesCI.Right) Then Plane = PartFeaturesALL.PlanesCI.Front
-        Dim prof As Object = InsertNewSketch(objCadPart, Plane, objRefPlane)
+        Dim prof As Object = If(objSketch, InsertNewSketch(objCadPart, Plane, objRefPlane))
         Dim c As Double = Math.Cos(RotateRad) * Scale, s As Double = Math.Sin(RotateRad) * Scale
         Dim P = Function(x As Double, y As Double) New Double() {x * c + y * s, y * c - x * s}
         ' Each end keypoint: element, keypoint index, x, y.

@@ -115,7 +115,7 @@ Public Class GearBelt
         pts.Add(New Double() {0, W / 2})
         With sk.SketchRevolveBase
             .Name = "Body"
-            .SketchCI.SketchName = "SketchRevolve"
+            .SketchCI.SketchName = "SketchRevolve" & strName
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
             For i As Integer = 1 To pts.Count
                 Dim p1() As Double = pts(i), p2() As Double = pts(i Mod pts.Count + 1)
@@ -129,7 +129,7 @@ Public Class GearBelt
         With sk.SketchExtrudeTooth
             .Name = "ToothCut"
             .IsCut = True
-            .SketchCI.SketchName = "SketchTooth"
+            .SketchCI.SketchName = "SketchTooth" & strName
             ' Depth1 runs along the Front plane's normal, toward side 2 (-y); Depth2 toward side 1.
             .Depth1 = -yA
             .Depth2 = yB
@@ -146,7 +146,7 @@ Public Class GearBelt
                 .Add(New LineCI(-wt, Rt, -bg / 2, Rb))
             End With
         End With
-        sk.Pattern.SetCircular("ToothPattern", N, Diameter_Pitch / 2)
+        sk.Pattern.SetCircular("Pattern" & strName, N, Diameter_Pitch / 2)
         AddHubBore(sk, W)
         Return sk
     End Function

@@ -153,7 +153,7 @@ Public MustInherit Class HubBore
                 .Name = "Bore"
                 .IsCut = True
                 .Axis = sk.SketchRevolveBase.Axis
-                .SketchCI.SketchName = "BoreSketch"
+                .SketchCI.SketchName = "BoreRevolveSketch"
                 .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
                 .SketchCI.Add(New LineCI(0, -dblL2, 0, dblL1))
                 .SketchCI.Add(New LineCI(0, dblL1, r + c, dblL1))

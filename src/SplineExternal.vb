@@ -475,7 +475,7 @@ Public MustInherit Class Spline
     ''' </summary>
     Protected Function GapSketch(ByVal blnExt As Boolean, ByVal w As Double, ByVal rIn As Double, ByVal r1 As Double, ByVal r2 As Double,
                                  ByVal rOut As Double, ByVal blnFillet As Boolean) As SketchCI
-        Dim sk As New SketchCI With {.SketchName = "ToothSketch", .Plane = PartFeaturesALL.PlanesCI.Front}
+        Dim sk As New SketchCI With {.SketchName = "SketchTooth" & strName, .Plane = PartFeaturesALL.PlanesCI.Front}
         Dim rb As Double = Db / 2, a As Double = Alpha, np As Integer = Math.Max(5, CInt(objOptions.Involute_Precision))
         r1 = Math.Max(r1, rb * 1.000001)
         Dim up(np, 1) As Double, dn(np, 1) As Double
@@ -529,7 +529,7 @@ Public MustInherit Class Spline
         With sk.SketchRevolveBase
             .Name = "SplineBody"
             .Depth = fw
-            .SketchCI.SketchName = "BodySketch"
+            .SketchCI.SketchName = "SketchRevolve" & strName
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
             .SketchCI.Add(New LineCI(rA, off - fw / 2, rB, off - fw / 2))
             .SketchCI.Add(New LineCI(rB, off - fw / 2, rB, off + fw / 2))
@@ -546,7 +546,7 @@ Public MustInherit Class Spline
             .Offset = -off
         End With
         With sk.Pattern
-            .SetCircular("ToothPattern", N, Dp / 2)
+            .SetCircular("Pattern" & strName, N, Dp / 2)
             .TeethToPattern = If(intSector > 0, intSector, N)
             .TeethToPatternGoNoGoSector = intSector
         End With

@@ -206,7 +206,7 @@ Public Class Sprocket
         pts.Add(New Double() {0, W / 2})
         With sk.SketchRevolveBase
             .Name = "Blank"
-            .SketchCI.SketchName = "SketchRevolve"
+            .SketchCI.SketchName = "SketchRevolve" & strName
             .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
             For i As Integer = 1 To pts.Count
                 Dim p1() As Double = pts(i), p2() As Double = pts(i Mod pts.Count + 1)
@@ -229,7 +229,7 @@ Public Class Sprocket
         With sk.SketchExtrudeTooth
             .Name = "ToothCut"
             .IsCut = True
-            .SketchCI.SketchName = "SketchTooth"
+            .SketchCI.SketchName = "SketchTooth" & strName
             .Depth1 = W / 2
             .Depth2 = W / 2
             .intSideSE = 2
@@ -246,7 +246,7 @@ Public Class Sprocket
                 .Add(New ArcByCSECI(-c(0), c(1), -y(0), y(1), -x(0), x(1), 1))
             End With
         End With
-        sk.Pattern.SetCircular("ToothPattern", N, Diameter_Pitch / 2)
+        sk.Pattern.SetCircular("Pattern" & strName, N, Diameter_Pitch / 2)
         AddHubBore(sk, W)
         Return sk
     End Function

@@ -1272,7 +1272,7 @@ Public Class Spur
         Else
             ' The blank is revolved (a disc, or a ring for an internal gear), so its cylinder takes the gear mates.
             With sk.SketchRevolveBase
-                .Name = "GearBlank" : .SketchCI.SketchName = "SketchBase" : .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
+                .Name = "GearBlank" : .SketchCI.SketchName = "SketchRevolve" & strName : .SketchCI.Plane = PartFeaturesALL.PlanesCI.Top
                 Dim r0 As Double = If(IsInternal, Ra, 0), r1 As Double = If(IsInternal, Blank_OD_of_Internal_Gear / 2, Ra)
                 .SketchCI.Add(New LineCI(r0, -fw / 2, r1, -fw / 2))
                 .SketchCI.Add(New LineCI(r1, -fw / 2, r1, fw / 2))
@@ -1289,7 +1289,7 @@ Public Class Spur
                 .Name = "TeethPattern" : .TeethToPattern = z : .PatternType = EntitiesCI.PatternType.Linear : .RepeatIncrement = dblCirclePitch / UnitsPerInch
             End With
         Else
-            sk.Pattern.SetCircular("TeethPattern", z, D / 2)
+            sk.Pattern.SetCircular("Pattern" & strName, z, D / 2)
         End If
         If IsRack Then
             If blnHelix Then RackSpace(sc, dblCirclePitch / 2 * Math.Cos(Bt), Math.PI * Mn - Sn, An) Else RackSpace(sc, dblCirclePitch / 2, dblCirclePitch - St, At)
@@ -1297,15 +1297,15 @@ Public Class Spur
             ToothSpace(sc)
         End If
         If Not blnHelix Then
-            sc.SketchName = "SketchTooth"
+            sc.SketchName = "SketchTooth" & strName
             With sk.SketchExtrudeTooth
                 .Name = "TeethCutExtrude" : .SketchCI = sc : .IsCut = True : .Depth1 = fw / 2 : .Depth2 = fw / 2 : .intSideSE = 2
             End With
         Else
             Dim h As HelixCI = If(IsRack, sk.HelicalRackTooth, sk.HelicalGearTooth)
-            sc.SketchName = If(IsRack, "SketchHelicalRackTooth", "SketchHelixTooth")
+            sc.SketchName = If(IsRack, "SketchHelicalRackTooth", "SketchHelix" & strName)
             h.SketchCI = sc : h.SketchName = sc.SketchName : h.CutName = If(IsRack, "HelicalRackCut", "HelixCut")
-            h.HelixName = "Helix" : h.HelixPlaneName = "HelixPlane" : h.ToothPlaneName = "ToothPlane"
+            h.HelixName = "GearHelix" & strName : h.HelixPlaneName = "HelixPlane" : h.ToothPlaneName = "ToothPlane"
             h.dblHelixAngle = dblHelicalAngle : h.Clockwise = Helix_Direction = HelixDirection.Right_Hand
             h.dblPlaneOffset = fw / 2 : h.dblHelixDiameter = D : h.dblWormLead = Math.PI * D / Math.Tan(Bt)
             h.dblHelixDepth = If(IsRack, fw / 2 / Math.Cos(Bt) + Mn, fw)

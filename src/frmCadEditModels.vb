@@ -3,6 +3,8 @@ Imports System.Runtime.Serialization.Formatters.Soap
 
 Public Class frmCadEditModels
     Protected m_strConfigInternalIDs() As String
+    ''' <summary>The suffix of the sketch and feature names: the component's name, or the one chosen in the list.</summary>
+    Private m_strConfigName As String = ""
     ''' <summary>The bevel pair being edited, named so ProcessCustomProperty finds each one's mate.</summary>
     Public myBevelEdit01 As Bevel
     Public myBevelEdit02 As Bevel
@@ -54,8 +56,8 @@ Public Class frmCadEditModels
 
         Dim blnUseOverRide As Boolean
 
-
-        Return ""
+        ' The ring is revolved as a spur blank is.
+        Return UpdateSpurBase(objCad, objCadPart, objPartCI, strSketchName)
     End Function
 
     ''' <summary>
@@ -101,7 +103,9 @@ Public Class frmCadEditModels
         Dim blnUseOverRide As Boolean
         Dim objTeq As SolidEdgeFramework.Application
 
-        Return ""
+        ' A spline's tooth space closes each end of its two involutes with at least one arc.
+        strResults = UpdateSketchWithSpline(objCadPart, objPartCI, strSketchName, 0, 2)
+        Return strResults
 
     End Function
     Public Function UpdateSplineToothExtrusion(ByVal objCad As Object, ByVal objCadPart As Object, _
@@ -111,7 +115,7 @@ Public Class frmCadEditModels
         Dim strSketchName As String = CStr(objPartCI.PartCAD(Nothing, False).SketchExtrudeTooth.Name)
         Dim dblFaceWidth As Double = objPartCI.dblFaceWidth / 2      'half of face width for spline interference
 
-        Return ""
+        Return UpdateToothCut(objCadPart, objPartCI, objPartCI.PartCAD(Nothing, False).SketchExtrudeTooth)
     End Function
 
     ''' <summary>
@@ -157,7 +161,9 @@ Public Class frmCadEditModels
 
         Dim blnUseOverRide As Boolean
 
-        Return ""
+        ' The blank is redrawn about the axis it was revolved on.
+        strResults = RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(Nothing, False).SketchRevolveBase.SketchCI, strSketchName, True)
+        Return strResults
 
     End Function
     Public Function UpdateSpurHelicalSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
@@ -176,7 +182,10 @@ Public Class frmCadEditModels
         If objPartCI.dblHelicalAngle > 0.001 Then   'helical gears
             ' 0.0254 is metres per inch. For example, objPartCI.inch = 1 gives 0.0254.
             dblConversion = 0.0254 / objPartCI.inch
-
+            ' An internal gear's tooth is fixed where it lies, as CreatePartInCad drew it.
+            strResults = RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(Nothing, False).HelicalGearTooth.SketchCI, strSketchName, False,
+                                      objPartCI.External_Internal_Rack <> Spur.ExternalInternalRack.External)
+            Return strResults
         End If
 
         Return ""
@@ -193,7 +202,12 @@ Public Class frmCadEditModels
         Dim blnUseOverRide As Boolean
 
         If objPartCI.dblHelicalAngle > 0.001 Then   'helical gears
-
+            ' The cut runs the face width (twice the tooth plane's offset), one turn per lead.
+            Dim objHelix As HelixCI = objPartCI.PartCAD(myAP).HelicalGearTooth
+            Dim objFeature As Object = FindFeature(objCadPart, strCutName)
+            If objFeature Is Nothing Then Return "The helix " & strCutName & " was not found in the active part."
+            dblConversion = CadScale(objPartCI, CadUnits.ciM)
+            objFeature.ModifyHelix(objHelix.dblPlaneOffset * 2 * dblConversion, objHelix.dblWormLead * dblConversion)
         End If
 
         Return ""
@@ -204,7 +218,9 @@ Public Class frmCadEditModels
         Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
         Dim dblFaceWidth As Double = objPartCI.dblFaceWidth / 2.0       'half of face width for spline interference
 
-        Return ""
+        ' A helical tooth is cut by the helix instead.
+        If objPartCI.dblHelicalAngle > 0.001 Then Return ""
+        Return UpdateToothCut(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth)
     End Function
 
     Public Function UpdateSpurToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
@@ -220,14 +236,72 @@ Public Class frmCadEditModels
         Dim strResults As String
         Dim blnUseOverRide As Boolean
 
-        Return ""
+        ' A helical tooth is in the helical sketch. An internal gear's tooth is fixed where it lies.
+        If objPartCI.dblHelicalAngle > 0.001 Then Return ""
+        strResults = RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth.SketchCI, strSketchName, False,
+                                  objPartCI.External_Internal_Rack = Spur.ExternalInternalRack.Internal)
+        Return strResults
 
     End Function
 
+    ''' <summary>
+    ''' Redraws the spline's tooth sketch, its involutes as B-splines. Only a sketch that holds
+    ''' B-splines and at least intLineCheck lines and intArcCheck arcs is taken for it; an internal
+    ''' spline's tooth is fixed where it lies, as CreatePartInCad drew it.
+    ''' </summary>
     Private Function UpdateSketchWithSpline(ByVal objCadPart As Object, ByVal objPartCI As Object, _
                                             ByVal strSketchName As String, ByVal intLineCheck As Short, _
                                             ByVal intArcCheck As Short) As String
+        Dim objSketch As Object = FindSketch(objCadPart, strSketchName)
+        If objSketch IsNot Nothing AndAlso (objSketch.BSplineCurves2d.Count = 0 OrElse objSketch.Lines2d.Count < intLineCheck OrElse objSketch.Arcs2d.Count < intArcCheck) Then
+            Return "The sketch " & strSketchName & " is not a spline tooth sketch."
+        End If
+        Return RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(Nothing, False).SketchExtrudeTooth.SketchCI, strSketchName, False, TypeOf objPartCI Is SplineInternal)
+    End Function
 
+    ''' <summary>The active part's sketch named strSketchName, or Nothing.</summary>
+    Private Function FindSketch(ByVal objCadPart As Object, ByVal strSketchName As String) As Object
+        Dim intIndex As Short
+        For intIndex = 1 To objCadPart.Sketches.Count
+            If GetSketchName(objCadPart, intIndex) = strSketchName Then Return objCadPart.Sketches.Item(intIndex).Profiles.Item(1)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The feature of the active part named strName, or Nothing.</summary>
+    Private Function FindFeature(ByVal objCadPart As Object, ByVal strName As String) As Object
+        If objCadPart.Models.Count = 0 Then Return Nothing
+        For Each objFeature As Object In objCadPart.Models.Item(1).Features
+            If objFeature.Name = strName Then Return objFeature
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Clears the active part's sketch named strSketchName (keeping its axis when blnLeaveAxis) and
+    ''' draws sc in it as CreatePartInCad drew it; the features made from it follow. Returns a message
+    ''' naming the sketch when the part has none of that name.
+    ''' </summary>
+    Private Function RedrawSketch(ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal sc As SketchCI, ByVal strSketchName As String,
+                                  ByVal blnLeaveAxis As Boolean, Optional ByVal blnOrigin As Boolean = False) As String
+        Dim objSketch As Object = FindSketch(objCadPart, strSketchName)
+        If objSketch Is Nothing Then Return "The sketch " & strSketchName & " was not found in the active part."
+        DeleteSketchEntities(objCadPart, objSketch, blnLeaveAxis)
+        DrawSketch(objCadPart, sc.Entities, sc.Plane, Nothing, Nothing, strSketchName, Nothing, CadScale(objPartCI, CadUnits.ciM), 0, blnOrigin, objSketch)
+        Return ""
+    End Function
+
+    ''' <summary>Sets the extent of the tooth cut objCut names from its depths, as ExtrudeSketchCI made it.</summary>
+    Private Function UpdateToothCut(ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal objCut As ExtrudeCI) As String
+        Dim objFeature As Object = FindFeature(objCadPart, objCut.Name)
+        Dim dblScale As Double = CadScale(objPartCI, CadUnits.ciM)
+        If objFeature Is Nothing Then Return "The tooth cut " & objCut.Name & " was not found in the active part."
+        If objCut.Depth1 = objCut.Depth2 Then
+            objFeature.ApplyDirection1Extent(SolidEdgePart.FeaturePropertyConstants.igFinite, SolidEdgePart.FeaturePropertyConstants.igSymmetric, (objCut.Depth1 + objCut.Depth2) * dblScale)
+        Else
+            objFeature.ApplyDirection1Extent(SolidEdgePart.FeaturePropertyConstants.igFinite, SolidEdgePart.FeaturePropertyConstants.igRight, objCut.Depth1 * dblScale)
+            objFeature.ApplyDirection2Extent(SolidEdgePart.FeaturePropertyConstants.igFinite, SolidEdgePart.FeaturePropertyConstants.igLeft, objCut.Depth2 * dblScale)
+        End If
         Return ""
     End Function
 
@@ -259,7 +333,8 @@ Public Class frmCadEditModels
         Dim dblToothFace As Double = objPartCI.dblSprocketThickness
         Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
 
-        Return ""
+        ' The cut runs through every strand, as the part was built.
+        Return UpdateToothCut(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth)
     End Function
 
     Public Function UpdateBeltPulley(ByVal objCad As Object, ByVal strName As String, _
@@ -284,7 +359,7 @@ Public Class frmCadEditModels
 
             End Select
 
-            ' A single groove and multiple grooves are handled separately.
+            ' PartCAD draws one groove or several in the one sheave sketch.
             Select Case .intNumberOfGrooves
                 Case 1
 
@@ -292,9 +367,10 @@ Public Class frmCadEditModels
                     'multi-belt
             End Select
 
+            strResults = RedrawSketch(objCadPart, objPartCI, .PartCAD(myAP).SketchRevolveBase.SketchCI, strSketchName, True)
         End With
 
-        Return ""
+        Return strResults
     End Function
 
     ''' <summary>
@@ -334,7 +410,11 @@ Public Class frmCadEditModels
                                                    ByVal objPartCI As Bevel, ByVal myAP As AssyPosition, _
                                                    ByVal intIndex As Integer) As String
         Dim strSketchName As String = "ToothSketch" & intIndex.ToString
-        Return ""
+        ' The part has a tooth sketch for each loft or sweep section (2 or 5); the others are skipped.
+        Dim sk As PartFeaturesALL = objPartCI.PartCAD(myAP)
+        Dim sc As SketchCI = If(sk.Sweep.Name <> "", sk.Sweep.SketchesCI(intIndex - 1), sk.SketchLoftTooth.Sketch(intIndex - 1))
+        If sc Is Nothing Then Return ""
+        Return RedrawSketch(objCadPart, objPartCI, sc, strSketchName, False)
     End Function 'UpdateBevelToothSketch
 
 
@@ -350,7 +430,7 @@ Public Class frmCadEditModels
 
         Dim objPart As Bevel = objPartCI
 
-        Return ""
+        Return RedrawSketch(objCadPart, objPart, objPart.PartCAD(myAP).SketchRevolveBase.SketchCI, strSketchName, True)
     End Function
 
     ''' <summary>
@@ -384,7 +464,8 @@ Public Class frmCadEditModels
         Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.Name
         Dim dblFaceWidth As Double = objPartCI.dblToothWidth / 2     'half of face width for spline interference
 
-        Return ""
+        ' A single cast flange puts the toothed face off centre, so both depths are kept.
+        Return UpdateToothCut(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth)
     End Function
 
     Public Function UpdateGearBeltToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
@@ -394,7 +475,7 @@ Public Class frmCadEditModels
 
         Dim strSketchName As String = objPartCI.PartCAD(myAP).SketchExtrudeTooth.SketchCI.SketchName
 
-        Return ""
+        Return RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth.SketchCI, strSketchName, False)
 
     End Function
 
@@ -419,7 +500,7 @@ Public Class frmCadEditModels
             Return False
         End If
 
-        ' Each flange option has its own branch.
+        ' PartCAD draws each flange option into the one body sketch.
         Select Case CType(objPartCI, GearBelt).Flange_Creation
             Case GearBelt.FlangeCreation.No_Flange
 
@@ -431,12 +512,18 @@ Public Class frmCadEditModels
 
         End Select
 
-
-        Return ""
+        strResults = RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchRevolveBase.SketchCI, strSketchName, True)
+        Return strResults
     End Function
 
+    ''' <summary>Deletes every element of the sketch, but its axis of revolution when blnLeaveAxis.</summary>
     Public Function DeleteSketchEntities(ByVal objCadPart As Object, ByVal objSketch As Object, ByVal blnLeaveAxis As Boolean) As Boolean
-
+        ' From the last to the first, so the elements not yet reached keep their numbers.
+        For Each objElements As Object In New Object() {objSketch.Lines2d, objSketch.Arcs2d, objSketch.Circles2d, objSketch.BSplineCurves2d}
+            For intIndex As Integer = objElements.Count To 1 Step -1
+                If Not (blnLeaveAxis AndAlso objElements Is objSketch.Lines2d AndAlso objElements.Item(intIndex).IsAxisOfRevolution) Then objElements.Item(intIndex).Delete()
+            Next
+        Next
 
         Return True
     End Function
@@ -458,13 +545,14 @@ Public Class frmCadEditModels
 
         Dim objPart As Sprocket = objPartCI
 
-        Return ""
+        strResults = RedrawSketch(objCadPart, objPart, objPart.PartCAD(myAP).SketchRevolveBase.SketchCI, strSketchName, True)
+        Return strResults
     End Function
 
     Public Function UpdateSprocketToothSketch(ByVal objCad As Object, ByVal objCadPart As Object, _
                                    ByVal objPartCI As Sprocket, ByVal myAP As AssyPosition, _
                                ByVal strSketchName As String) As String
-        Return ""
+        Return RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(myAP).SketchExtrudeTooth.SketchCI, strSketchName, False)
     End Function
 
     Public Function UpdateAllBore(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal strSketchName As String, ByVal intEntityRef As Short) As String
@@ -497,29 +585,37 @@ Public Class frmCadEditModels
         Else
             objLine1 = objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI.Entities(4)
         End If
-        Return ""
+        ' The bore is redrawn about the axis it was revolved on.
+        Return RedrawSketch(objCadPart, objPartCI, objPartCI.PartCAD(Nothing, False).TaperBoreRevolve.SketchCI, strSketchName, True)
     End Function
 
     Public Function UpdateAllPattern(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal strPatternName As String) As String
-
+        ' The teeth are patterned round the axis as CreatePartInCad patterned them; a kind without a
+        ' circular pattern is skipped.
+        Dim objPattern As PatternCI = objPartCI.PartCAD(Nothing, False).Pattern
+        If objPattern.PatternType <> EntitiesCI.PatternType.Circular Then Return ""
+        Dim objFeature As Object = FindFeature(objCadPart, strPatternName)
+        If objFeature Is Nothing Then Return "The pattern " & strPatternName & " was not found in the active part."
+        objFeature.ModifyCircular(objPattern.TeethToPattern, objPattern.RepeatIncrement, objPattern.dblPatternRadius * CadScale(objPartCI, CadUnits.ciM))
         Return ""
 
     End Function
     Private Function GetRevolutionName(ByVal objCadPart As Object, ByVal intIndex As Short) As String
-
-        Return ""
+        ' The name of the part's revolved protrusion number intIndex, or "" past the last.
+        If objCadPart.Models.Count = 0 OrElse intIndex > objCadPart.Models.Item(1).RevolvedProtrusions.Count Then Return ""
+        Return objCadPart.Models.Item(1).RevolvedProtrusions.Item(intIndex).Name
 
     End Function
     Private Function GetSketchName(ByVal objCadPart As Object, ByVal intIndex As Short) As String
-
-        Return ""
+        ' The name of the part's sketch number intIndex.
+        Return objCadPart.Sketches.Item(intIndex).Profiles.Item(1).Name
 
     End Function
 
     Public Function UpdateAllAuxiliarySketch(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal objAux As ExtrudeCI, ByVal strSketchName As String) As String
-
-
-        Return ""
+        ' Only the kinds that draw one have an auxiliary sketch.
+        If objAux.SketchCI.Entities Is Nothing Then Return ""
+        Return RedrawSketch(objCadPart, objPartCI, objAux.SketchCI, strSketchName, False)
     End Function
 
     Private Sub frmCadEditModels_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
@@ -557,9 +653,23 @@ Public Class frmCadEditModels
         MakeDuplicate(objChance)
         UpdateAllConfigList()
     End Sub
+    ''' <summary>
+    ''' Lists the names the active part was built under (what follows "SketchRevolve" in its sketch
+    ''' names) and chooses the component's own name when it is one of them. Until a name is chosen
+    ''' the suffix is the component's name, so a part built for another component is left alone.
+    ''' </summary>
     Private Sub UpdateAllConfigList()
+        Dim objCad As Object = CadRoutines.GetCAD()
+        Dim intIndex As Short
 
-
+        cboConfigList.Items.Clear()
+        m_strConfigName = grdEditModels.SelectedObject.strName
+        If objCad IsNot Nothing AndAlso TypeOf objCad.ActiveDocument Is SolidEdgePart.PartDocument Then
+            For intIndex = 1 To objCad.ActiveDocument.Sketches.Count
+                If GetSketchName(objCad.ActiveDocument, intIndex).StartsWith("SketchRevolve") Then cboConfigList.Items.Add(GetSketchName(objCad.ActiveDocument, intIndex).Substring(13))
+            Next
+        End If
+        cboConfigList.SelectedItem = m_strConfigName
     End Sub
 
     ''' <summary>
@@ -594,7 +704,8 @@ Public Class frmCadEditModels
     End Sub
 
     Private Sub cboConfigList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboConfigList.SelectedIndexChanged
-
+        ' The name chosen becomes the suffix that Update CAD looks for.
+        If cboConfigList.SelectedIndex >= 0 Then m_strConfigName = cboConfigList.Text
     End Sub
 
     ''' <summary>
@@ -628,8 +739,8 @@ Public Class frmCadEditModels
 
             ' The configuration name becomes the suffix of each feature name. For example,
             ' "Default" gives "SketchRevolveDefault" and "PatternDefault". With no selection the
-            ' bare prefixes are used.
-            strConfigName = cboConfigList.Text
+            ' component's own name is used.
+            strConfigName = m_strConfigName
             Dim myAP As AssyPosition = Nothing
 
             ' Spur racks and worm gear sets stop the update with a message. Any type without a
@@ -694,7 +805,24 @@ Public Class frmCadEditModels
                 Exit Sub
             End If
 
+            ' A part built for another component lacks the sketches named above: it is left as it is.
+            If strMsg <> "" Then
+                MessageBox.Show(strMsg, "GearTraxSE", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                My.Forms.frmGearTrax.blnCreatingModel = False
+                Exit Sub
+            End If
+
             strTemp = UpdateAllBore(objCad, objCadPart, grdEditModels.SelectedObject, "BoreRevolveSketch", 2)
+            If strTemp <> "" Then
+                strMsg = strMsg & vbCrLf & strTemp
+            End If
+
+            For Each blnSide1 As Boolean In {True, False}
+                strTemp = UpdateHub(objCad, objCadPart, grdEditModels.SelectedObject, blnSide1)
+                If strTemp <> "" Then
+                    strMsg = strMsg & vbCrLf & strTemp
+                End If
+            Next
 
             strTemp = UpdateKeyway(objCad, objCadPart, grdEditModels.SelectedObject)
             If strTemp <> "" Then
@@ -729,13 +857,23 @@ Public Class frmCadEditModels
     End Sub
 
     Public Function UpdateHub(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal blnSide1 As Boolean) As String
-
-        Return ""
+        ' A hub is redrawn about its axis where the part has its revolve; a side without one is skipped.
+        Dim sk As PartFeaturesALL = objPartCI.PartCAD(Nothing, False)
+        Dim objHub As RevolveCI = If(blnSide1, sk.HubRevolve1, sk.HubRevolve2)
+        Dim intIndex As Short = 1
+        If objHub.SketchCI.Entities Is Nothing Then Return ""
+        Do While GetRevolutionName(objCadPart, intIndex) <> ""
+            If GetRevolutionName(objCadPart, intIndex) = objHub.Name Then Return RedrawSketch(objCadPart, objPartCI, objHub.SketchCI, objHub.SketchCI.SketchName, True)
+            intIndex += 1
+        Loop
+        Return "The hub " & objHub.Name & " was not found in the active part."
     End Function
 
     Public Function UpdateKeyway(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object) As String
-
-        Return ""
+        ' The keyway (or a sector gage's relief) is redrawn where the part was built with one.
+        Dim objKeyway As ExtrudeCI = objPartCI.PartCAD(Nothing, False).Keyway
+        If objKeyway.SketchCI.Entities Is Nothing Then Return ""
+        Return RedrawSketch(objCadPart, objPartCI, objKeyway.SketchCI, objKeyway.SketchCI.SketchName, False)
     End Function
 
     Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -782,8 +920,7 @@ Public Class frmCadEditModels
         ' Redraws the grid before the values are copied back.
         grdEditModels.Refresh()
 
-        ' Only Spur, Sprocket, BeltPulley, WormGearSet and Bevel have a copy routine. For GearBelt
-        ' and the spline types no values are copied back.
+        ' Each kind the screen edits has its copy routine.
         If objTemp IsNot Nothing Then
             If TypeOf grdEditModels.SelectedObject Is Spur Then
                 DuplicateSpur(CType(objTemp, Spur), objChance)
@@ -796,11 +933,11 @@ Public Class frmCadEditModels
             ElseIf TypeOf grdEditModels.SelectedObject Is Bevel Then
                 DuplicateBevel(CType(objTemp, Bevel), objChance)
             ElseIf TypeOf grdEditModels.SelectedObject Is GearBelt Then
-
+                DuplicateGearBelt(CType(objTemp, GearBelt), objChance)
             ElseIf TypeOf grdEditModels.SelectedObject Is SplineExternal Then
-
+                DuplicateSpline(CType(objTemp, SplineExternal), objChance)
             ElseIf TypeOf grdEditModels.SelectedObject Is SplineInternal Then
-
+                DuplicateSpline(CType(objTemp, SplineInternal), objChance)
             End If
         End If
 
@@ -921,6 +1058,66 @@ Public Class frmCadEditModels
         sOut.dblPitchDiameter = sIn.dblPitchDiameter
         sOut.Deep_Groove = sIn.Deep_Groove
         sOut.intNumberOfGrooves = sIn.intNumberOfGrooves
+        sOut.strName = sIn.strName
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+        sOut.Keyway_Position = sIn.Keyway_Position
+    End Sub
+
+    ''' <summary>
+    ''' Hub values are copied for both sides, index 1 and index 2.
+    ''' </summary>
+    Public Sub DuplicateGearBelt(ByVal sIn As GearBelt, ByRef sOut As GearBelt)
+        sOut.Units = sIn.Units
+        sOut.Belt_Pitch = sIn.Belt_Pitch
+        sOut.Belt_Width = sIn.Belt_Width
+        sOut.Flange_Creation = sIn.Flange_Creation
+        sOut.intNumberOfTeeth = sIn.intNumberOfTeeth
+        sOut.strName = sIn.strName
+        sOut.dblBore(sOut) = sIn.dblBore(sIn)
+        sOut.dblBoreChamfer = sIn.dblBoreChamfer
+        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
+        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
+        sOut(1) = sIn(1)
+        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
+        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
+        sOut(2) = sIn(2)
+        sOut.Keyway = sIn.Keyway
+        sOut.Keyway_Position = sIn.Keyway_Position
+    End Sub
+
+    ''' <summary>
+    ''' For an external or an internal spline. The reference and blank diameters follow the teeth
+    ''' until they are typed, so they are copied only where they differ from what the teeth give.
+    ''' </summary>
+    Public Sub DuplicateSpline(ByVal sIn As Spline, ByRef sOut As Spline)
+        sOut.Standard = sIn.Standard
+        sOut.Root_and_Fit = sIn.Root_and_Fit
+        sOut.Tolerance_Class = sIn.Tolerance_Class
+        sOut.Spline_Fit_Class = sIn.Spline_Fit_Class
+        sOut.Tolerance_Class_JIS = sIn.Tolerance_Class_JIS
+        sOut.Spline_Fit_Class_JIS = sIn.Spline_Fit_Class_JIS
+        sOut.Tolerance_Grade = sIn.Tolerance_Grade
+        sOut.Manufacturing_Method_DIN = sIn.Manufacturing_Method_DIN
+        sOut.Number_of_Teeth = sIn.Number_of_Teeth
+        sOut.Face_Width = sIn.Face_Width
+        sOut.Pitch_Diametral = sIn.Pitch_Diametral
+        sOut.Pitch_Diametral_Stub = sIn.Pitch_Diametral_Stub
+        If sOut.Reference_Diameter <> sIn.Reference_Diameter Then sOut.Reference_Diameter = sIn.Reference_Diameter
+        CObj(sOut).Deviation = CObj(sIn).Deviation
+        If TypeOf sIn Is SplineExternal Then
+            CType(sOut, SplineExternal).Spline_Gages_EXT = CType(sIn, SplineExternal).Spline_Gages_EXT
+        Else
+            CType(sOut, SplineInternal).Spline_Gages_INT = CType(sIn, SplineInternal).Spline_Gages_INT
+            If CObj(sOut).Blank_Diameter <> CObj(sIn).Blank_Diameter Then CObj(sOut).Blank_Diameter = CObj(sIn).Blank_Diameter
+        End If
         sOut.strName = sIn.strName
         sOut.dblBore(sOut) = sIn.dblBore(sIn)
         sOut.dblBoreChamfer = sIn.dblBoreChamfer

@@ -38,6 +38,11 @@ Namespace SolidEdgeFrameworkSupport
         Friend Function StyleText() As String
             Return If(Style.DashName = "", "", " style=" & Listing.Q(Style.DashName))
         End Function
+
+        ''' <summary>Takes the element out of its sketch, with its relations and dimensions.</summary>
+        Public Sub Delete()
+            Prof.Remove(Me)
+        End Sub
     End Class
 
     Public Class GeometryStyle2d
@@ -50,6 +55,12 @@ Namespace SolidEdgeFrameworkSupport
     Public Class Line2d
         Inherits Geometry2d
         Friend X1, Y1, X2, Y2 As Double
+        ''' <summary>Whether this line is its sketch's axis of revolution.</summary>
+        Public ReadOnly Property IsAxisOfRevolution As Boolean
+            Get
+                Return Prof IsNot Nothing AndAlso Prof.AxisLine Is Me
+            End Get
+        End Property
         Friend Overrides Function Ends() As List(Of Double())
             Return New List(Of Double()) From {New Double() {X1, Y1}, New Double() {X2, Y2}}
         End Function
@@ -146,6 +157,13 @@ Namespace SolidEdgeFrameworkSupport
             Prof.Elements.Add(g)
             Return Append(g)
         End Function
+        Friend Sub Drop(g As Geometry2d)
+            If L.Remove(TryCast(g, T)) Then
+                For i As Integer = 0 To L.Count - 1
+                    L(i).Number = i + 1
+                Next
+            End If
+        End Sub
     End Class
 
     Public Class Lines2d

@@ -319,6 +319,15 @@ Namespace SolidEdgePart
             Return If(ValidationCriteria = ProfileValidationType.igProfileClosed AndAlso open > 0, 1, 0)
         End Function
 
+        ''' <summary>Takes element g out of the sketch, with the relations and dimensions that name it.</summary>
+        Friend Sub Remove(g As Geometry2d)
+            Elements.Remove(g)
+            Lines2d.Drop(g) : Arcs2d.Drop(g) : Circles2d.Drop(g) : BSplineCurves2d.Drop(g)
+            Relations2d.L.RemoveAll(Function(r) r.Objects.Contains(g))
+            Dimensions.L.RemoveAll(Function(d) d.Objects.Contains(g))
+            If AxisLine Is g Then AxisLine = Nothing
+        End Sub
+
         Friend Sub Describe(lines As List(Of String))
             lines.Add("Sketch " & Number & " " & Listing.Q(Name) & " on " & Listing.Label(Plane) & " elements=" & Elements.Count & Checked & If(Visible, "", " hidden"))
             For Each g In Elements
@@ -424,6 +433,20 @@ Namespace SolidEdgePart
         ''' <summary>Gives the extrusion a second extent, the other way from the first.</summary>
         Public Sub ApplyDirection2Extent(ExtentType As Integer, ExtentSide As Integer, Distance As Double)
             Params.Add("direction2=" & SolidEdgePart.Model.Side(ExtentType) & " side2=" & SolidEdgePart.Model.Side(ExtentSide) & " distance2=" & Listing.F(Distance))
+        End Sub
+
+        ''' <summary>Sets the extrusion's first extent (igSymmetric: half each way) and drops its second.</summary>
+        Public Sub ApplyDirection1Extent(ExtentType As Integer, ExtentSide As Integer, Distance As Double)
+            Params.RemoveAll(Function(p) p.StartsWith("direction2="))
+            SetParams("side=" & SolidEdgePart.Model.Side(ExtentSide), "distance=" & Listing.F(Distance))
+        End Sub
+
+        ''' <summary>Replaces each parameter "name=…" by the one given.</summary>
+        Friend Sub SetParams(ParamArray kv() As String)
+            For Each p In kv
+                Dim i As Integer = Params.FindIndex(Function(q) q.StartsWith(p.Substring(0, p.IndexOf("="c) + 1)))
+                If i < 0 Then Params.Add(p) Else Params(i) = p
+            Next
         End Sub
 
         ''' <summary>The elements of the feature's sketches that make faces (not an axis line, not construction).</summary>
@@ -534,9 +557,17 @@ Namespace SolidEdgePart
     End Class
     Public Class HelixCutout
         Inherits PartFeature
+        ''' <summary>Sets the helix Height long, one turn per Pitch.</summary>
+        Public Sub ModifyHelix(Height As Double, Pitch As Double)
+            SetParams("height=" & Listing.F(Height), "pitch=" & Listing.F(Pitch), "turns=" & Listing.F(Height / Pitch))
+        End Sub
     End Class
     Public Class Pattern
         Inherits PartFeature
+        ''' <summary>Sets a circular pattern to Count copies, each AngleIncrement (radians) further, on a circle of Radius.</summary>
+        Public Sub ModifyCircular(Count As Integer, AngleIncrement As Double, Radius As Double)
+            SetParams("count=" & Count, "increment=" & Listing.F(AngleIncrement), "radius=" & Listing.F(Radius))
+        End Sub
     End Class
     Public Class MirrorCopy
         Inherits PartFeature
