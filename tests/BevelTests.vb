@@ -22,7 +22,7 @@ Public Class BevelTests
     Public Sub PinionPartHasBlankToothCutPatternAndPairProperties()
         Dim s As String = PartListing(objBevel01, 0)
         Assert.Contains("RevolvedProtrusion ""BevelBlank""", s)
-        Assert.Matches("Pattern ""ToothPattern"" .*refs \[LoftedCutout ""ToothCut""\] circular count=18 ", s)
+        Assert.Matches("Pattern ""PatternBevel Pinion"" .*refs \[LoftedCutout ""ToothCut""\] circular count=18 ", s)
         Assert.Equal(36.0, Prop(s, "mgNumber of Teeth"))
         ' 18 × 36 teeth, P = 10: tan γ = 18/36, γ = 26.5651°; A0 = D / (2 sin γ) = 2.01246 (Shigley, bevel gearing).
         Assert.Equal(26.5651, Prop(s, "Pitch Angle"), 4)

@@ -26,7 +26,7 @@ Public Class SplineTests
     End Function
     ' The body revolve's least (sg = -1) or greatest x (k = 0) or y (k = 1), inches.
     Private Shared Function Body(s As String, sg As Integer, Optional k As Integer = 0) As Double
-        Return Most(Segs(s, "BodySketch"), k, sg)
+        Return Most(Segs(s, "SketchRevolveSpline"), k, sg)
     End Function
 
     <Fact>
@@ -126,7 +126,7 @@ Public Class SplineTests
         Dim s As String = MatedListing(g, New AssyPosition With {.objComponent = g}, B92(Of SplineInternal)(), MateType.Bore)
         Assert.Matches("ExtrudedCutout ""ToothCut"" .*through-all", s)
         ' The part is bored to the spline's minor diameter, (N - 1)/P = 1.4375 in: radius 0.01825625 m.
-        Assert.Contains("0.01825625", s.Substring(s.IndexOf("""BoreSketch""")))
+        Assert.Contains("0.01825625", s.Substring(s.IndexOf("""BoreRevolveSketch""")))
         Assert.Contains("[ExtrudedCutout ""ToothCut""] circular count=24 increment=0.261799388 radius=0.01905" & vbLf, s)
     End Sub
 
@@ -137,7 +137,7 @@ Public Class SplineTests
         Dim s As String = MatedListing(g, New AssyPosition With {.objComponent = g}, B92(Of SplineExternal)(), MateType.Joined_Part_Side_1)
         Assert.Equal(0.5, Body(s, -1, 1), 4)
         Assert.Equal(1.5, Body(s, 1, 1), 4)
-        Dim strPlane As String = Regex.Match(s, """ToothSketch"" on RefPlane ""(\w+)""").Groups(1).Value
+        Dim strPlane As String = Regex.Match(s, """SketchToothSpline"" on RefPlane ""(\w+)""").Groups(1).Value
         Assert.Equal(0.0254, Val(Regex.Match(s, "RefPlane \d+ """ & strPlane & """ .*origin=\(\S+ (\S+),").Groups(1).Value), 6)
     End Sub
 

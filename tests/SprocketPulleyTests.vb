@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 
 Public Class SprocketPulleyTests
     Friend Shared Function Block(s As String, strSketch As String) As String
-        Return Regex.Match(s, "Sketch \d+ """ & strSketch & """ on[^\n]*\n((?:  [^\n]*\n)*)").Groups(1).Value
+        Return Regex.Match(s, "Sketch \d+ """ & strSketch & "[^""]*"" on[^\n]*\n((?:  [^\n]*\n)*)").Groups(1).Value
     End Function
     ' The listed sketch's lines off the axis as {x1, y1, x2, y2}, in units of u metres.
     Friend Shared Function Segs(s As String, Optional strSketch As String = "SketchRevolve", Optional u As Double = 0.0254) As Double()()

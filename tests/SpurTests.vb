@@ -28,8 +28,8 @@ Public Class SpurTests
     Public Sub PinionPartHasBlankTeethCutPatternedTwentyTimesBoreAndTextbookValues()
         Dim s As String = PartListing(New Spur)
         Assert.Contains("RevolvedProtrusion ""GearBlank""", s)
-        Assert.Matches("Pattern ""TeethPattern"" .*refs \[ExtrudedCutout ""TeethCutExtrude""\] circular count=20 ", s)
-        Assert.Equal(1.0, Inches(s, "TeethPattern", " radius="), 6)
+        Assert.Matches("Pattern ""PatternSpur Gear"" .*refs \[ExtrudedCutout ""TeethCutExtrude""\] circular count=20 ", s)
+        Assert.Equal(1.0, Inches(s, "PatternSpur Gear", " radius="), 6)
         Assert.Contains("RevolvedCutout ""Bore""", s)
         ' 20 T, P = 10, 20° (Shigley ch. 13). W = m cos α [(k - ½)π + z inv α] (ISO 21771). Pins 1.728/P: inv φ =
         ' inv α + dp/db + s/d - π/z, M = db/cos φ + dp; chordal d sin(90°/z), a + d/2 (1 - cos(90°/z)) (Machinery's).
@@ -44,7 +44,7 @@ Public Class SpurTests
         Dim s As String = PartListing(New Spur With {.dblHelicalAngle = 15})
         ' ψ = 15°, Pn = 10: Pt = Pn cos ψ, tan αt = tan αn/cos ψ, L = π d/tan ψ. Balls 1.728/Pn: inv φ = inv αt
         ' + dp/(z mn cos αn) + st/d - π/z, M = db/cos φ + dp (ISO 21771).
-        Assert.Matches("Pattern ""TeethPattern"" .*refs \[HelixCutout ""\w+""\] circular count=20 ", s)
+        Assert.Matches("Pattern ""PatternSpur Gear"" .*refs \[HelixCutout ""GearHelixSpur Gear""\] circular count=20 ", s)
         Assert.Equal(24.2764, Inches(s, "HelixCutout", " pitch="), 4)
         Assert.Contains("hand=igRight", s)
         Has(s, 4, "Diametral Pitch", 9.6593, "Pressure Angle", 20.6469, "Pitch Diameter", 2.0706, "Lead", 24.2764,
@@ -56,11 +56,11 @@ Public Class SpurTests
     <Fact>
     Public Sub InternalGearPartIsARingWithSixtySpacesMeasuredBetweenPins()
         Dim s As String = PartListing(New Spur With {.External_Internal_Rack = Spur.ExternalInternalRack.Internal, .intNumberOfTeeth = 60})
-        Assert.Matches("Pattern ""TeethPattern"" .*refs \[ExtrudedCutout ""TeethCutExtrude""\] circular count=60 ", s)
+        Assert.Matches("Pattern ""PatternSpur Gear"" .*refs \[ExtrudedCutout ""TeethCutExtrude""\] circular count=60 ", s)
         ' 60 T, P = 10: minor (tips) d - 2/P, major d + 2.5/P; the blank a ring. Pins 1.44/P: inv φ = e/d + inv α
         ' - dp/db, M = db/cos φ - dp, e = p/2, and e + 2 Fr tan α with Fr = 75 µm (Q8, d = 152.4 mm, as below).
-        Assert.Equal(2.9, Inches(s, """SketchBase""", "\n  Line2d 1 \("), 6)
-        Assert.True(Inches(s, """SketchBase""", "\n  Line2d 1 \(\S+ \S+ - \(") > 3.125)
+        Assert.Equal(2.9, Inches(s, """SketchRevolveSpur Gear""", "\n  Line2d 1 \("), 6)
+        Assert.True(Inches(s, """SketchRevolveSpur Gear""", "\n  Line2d 1 \(\S+ \S+ - \(") > 3.125)
         Has(s, 4, "Minor Diameter", 5.8, "Major Diameter", 6.25, "Measurement Between Pins - Min", 5.8665,
             "Measurement Between Pins - Max", 5.8723, "Pin Diameter", 0.144)
         NoteIsOnPart(s, False, Spur.ExternalInternalRack.Internal)
@@ -76,7 +76,7 @@ Public Class SpurTests
             Dim sg As Integer = Math.Sign(z), rp As Double = Math.Abs(z) / 20, rb As Double = rp * Math.Cos(a), n As Integer
             Dim th As Double = If(z > 0, Math.PI / z - (0.1 * (Math.PI / 2 + 0.6 * Math.Tan(a)) - 0.004) / 2, (Math.PI * 0.05 + 0.004) / 6)
             Dim ra As Double = rp + If(z > 0, 0.13, -0.1)
-            Dim blk As String = Regex.Match(PartListing(g), """SketchTooth"".*\n((  .*\n)+)").Groups(1).Value
+            Dim blk As String = Regex.Match(PartListing(g), """SketchToothSpur Gear"".*\n((  .*\n)+)").Groups(1).Value
             For Each v As Match In Regex.Matches(blk, "(?m)^  Line2d \d+ \((\S+), (\S+)\)")
                 Dim x As Double = Val(v.Groups(1).Value) / 0.0254, y As Double = Val(v.Groups(2).Value) / 0.0254, r As Double = Math.Sqrt(x * x + y * y)
                 If x <= 0 OrElse (r - rp) * (r - ra) > 0 Then Continue For
@@ -92,7 +92,7 @@ Public Class SpurTests
     Public Sub MetricGearTakesTheModuleInMillimetresAndScalesThePart()
         Dim s As String = PartListing(New Spur With {.Units = ciUnits.Millimeters, .Normal_Module = 2})
         ' m = 2, z = 20 (ISO 21771): d = 40, da = 44, df = 35, W3 = 15.321, M over 3.456 pins = 44.780.
-        Assert.Equal(20.0, Inches(s, "TeethPattern", " radius=") * 25.4, 6)
+        Assert.Equal(20.0, Inches(s, "PatternSpur Gear", " radius=") * 25.4, 6)
         Has(s, 3, "Pitch Diameter", 40, "Major Diameter", 44, "Minor Diameter", 35, "Span Measurement", 15.321,
             "Pin Diameter", 3.456, "Measurement Over Pins - Max", 44.78)
     End Sub
