@@ -400,8 +400,12 @@ Public Class frmCadEditModels
                                                    ByVal intIndex As Integer) As String
 
         Dim strSketchName As String = "ToothSketch" & intIndex.ToString
-
-
+        ' The plane the sketch lies on goes where the new PartCAD places the section, as CreatePartInCad placed it.
+        Dim sk As PartFeaturesALL = objPartCI.PartCAD(myAP)
+        Dim objSketch As Object = FindSketch(objCadPart, strSketchName)
+        If objSketch Is Nothing Then Return "The sketch " & strSketchName & " was not found in the active part."
+        If sk.Sweep.Name <> "" Then Return Edit3PointPlane(objCad, objCadPart, objPartCI, sk.Sweep.SketchesCI(intIndex - 1).dblPlanePoints, strSketchName, objSketch.Plane.Name)
+        objSketch.Plane.ModifyParallelDistance(Math.Abs(sk.SketchLoftTooth.dblXc(intIndex - 1)) * CadScale(objPartCI, CadUnits.ciM), If(sk.SketchLoftTooth.blnPlaneDirection(intIndex - 1), 1, SolidEdgePart.ReferenceElementConstants.igRight))
         Return ""
 
     End Function
@@ -414,14 +418,26 @@ Public Class frmCadEditModels
         Dim sk As PartFeaturesALL = objPartCI.PartCAD(myAP)
         Dim sc As SketchCI = If(sk.Sweep.Name <> "", sk.Sweep.SketchesCI(intIndex - 1), sk.SketchLoftTooth.Sketch(intIndex - 1))
         If sc Is Nothing Then Return ""
+        Dim strResults As String = UpdateBevelToothSketchGetDefinition(objCad, objCadPart, objPartCI, myAP, intIndex)
+        If strResults <> "" Then Return strResults
         Return RedrawSketch(objCadPart, objPartCI, sc, strSketchName, False)
     End Function 'UpdateBevelToothSketch
 
 
     Public Function Edit3PointPlane(ByVal objCad As Object, ByVal objCadPart As Object, ByVal objPartCI As Object, ByVal dblPoints(,) As Double, ByVal str3DSketchName As String, ByVal strPlaneName As String) As String
-        ' 0.0254 is metres per inch. For example, objPartCI.inch = 1 gives 0.0254.
-        Dim dblConversion As Double = 0.0254 / objPartCI.inch
-        Return False
+        ' Metres per unit of the component: 0.0254 for inches, 0.001 for millimetres.
+        Dim dblConversion As Double = CadScale(objPartCI, CadUnits.ciM)
+        Dim objPlane As Object = GetPlaneObjectByName(objCadPart, strPlaneName)
+        If objPlane Is Nothing Then Return "The plane " & strPlaneName & " of " & str3DSketchName & " was not found in the active part."
+        ' Each row is a point (x, y, z), placed as CreatePlaneBy3Points places it: (x, z, -y).
+        Dim dblXYZ(8) As Double
+        For intIndex As Integer = 0 To 2
+            dblXYZ(3 * intIndex) = dblPoints(intIndex, 0) * dblConversion
+            dblXYZ(3 * intIndex + 1) = dblPoints(intIndex, 2) * dblConversion
+            dblXYZ(3 * intIndex + 2) = -dblPoints(intIndex, 1) * dblConversion
+        Next
+        objPlane.ModifyBy3Points(dblXYZ, False)
+        Return ""
     End Function
 
     Public Function UpdateBevelBase(ByVal objCad As Object, ByVal objCadPart As Object, _

@@ -96,6 +96,8 @@ Namespace SolidEdgePart
         Friend U, W As Double()
         Friend How As String
         Friend Number As Integer
+        ''' <summary>The plane a parallel plane was made from.</summary>
+        Friend Parent As RefPlane
         Public Property Name As String
         Public Property Visible As Boolean = True
 
@@ -108,6 +110,29 @@ Namespace SolidEdgePart
         Friend Function To3D(x As Double, y As Double) As Double()
             Return Vec.Add(Vec.Add(O, U, x), W, y)
         End Function
+
+''' <summary>Puts a plane made parallel to another Distance away on side NormalSide (igLeft along the parent's normal, igRight against it).</summary>
+        Public Sub ModifyParallelDistance(Distance As Double, NormalSide As Integer)
+            If Parent Is Nothing Then Throw New InvalidOperationException("The plane was not made parallel to another.")
+            O = Vec.Add(Parent.O, Parent.N, If(NormalSide = ReferenceElementConstants.igRight, -Distance, Distance))
+            How = "parallel to " & Listing.Label(Parent) & " distance=" & Listing.F(Distance) & " side=" & Listing.EnumText(GetType(ReferenceElementConstants), NormalSide)
+        End Sub
+
+        ''' <summary>Puts a plane made through three points through the three given as x, y, z triples in Points, in that order.</summary>
+        Public Sub ModifyBy3Points(Points As Object, FlipNormal As Boolean)
+            If Not How.StartsWith("through ") Then Throw New InvalidOperationException("The plane was not made through three points.")
+            Dim v = Listing.Numbers(Points)
+            Through(Enumerable.Range(0, 3).Select(Function(i) Vec.V(v(3 * i), v(3 * i + 1), v(3 * i + 2))).ToList(), FlipNormal)
+        End Sub
+
+        ''' <summary>Puts the plane through p(0) (its origin), p(1) (along its x) and p(2), the normal flipped if asked.</summary>
+        Friend Sub Through(p As List(Of Double()), FlipNormal As Boolean)
+            Dim n = Vec.Unit(Vec.Cross(Vec.Subt(p(1), p(0)), Vec.Subt(p(2), p(0))))
+            If Vec.Len(n) = 0 Then Throw New ArgumentException("The three points lie on one line.")
+            If FlipNormal Then n = Vec.Scale(n, -1)
+            O = p(0) : U = Vec.Unit(Vec.Subt(p(1), p(0))) : W = Vec.Cross(n, U)
+            How = "through " & String.Join(" ", p.Select(Function(x) Vec.Text(x)))
+        End Sub
 
         Friend Function Describe() As String
             Return "RefPlane " & Number & " " & Listing.Q(Name) & " " & How & " origin=" & Vec.Text(O) & " x=" & Vec.Text(U) &
@@ -134,10 +159,9 @@ Namespace SolidEdgePart
         ''' <summary>A plane parallel to ParentPlane, Distance away on side NormalSide (igLeft along its normal, igRight against it).</summary>
         Public Function AddParallelByDistance(ParentPlane As Object, Distance As Double, NormalSide As Integer, Optional Pivot As Object = Nothing,
                                               Optional PivotOrigin As Object = Nothing, Optional Local As Object = Nothing, Optional Unused As Object = Nothing) As RefPlane
-            Dim pp = Plane(ParentPlane, "ParentPlane")
-            Dim k As Double = If(NormalSide = ReferenceElementConstants.igRight, -Distance, Distance)
-            Return Put(New RefPlane With {.O = Vec.Add(pp.O, pp.N, k), .U = pp.U, .W = pp.W,
-                .How = "parallel to " & Listing.Label(pp) & " distance=" & Listing.F(Distance) & " side=" & Listing.EnumText(GetType(ReferenceElementConstants), NormalSide)})
+            Dim pp = Plane(ParentPlane, "ParentPlane"), p As New RefPlane With {.Parent = pp, .U = pp.U, .W = pp.W}
+            p.ModifyParallelDistance(Distance, NormalSide)
+            Return Put(p)
         End Function
 
         ''' <summary>
@@ -172,10 +196,9 @@ Namespace SolidEdgePart
                 If e Is Nothing Then Throw New ArgumentException("Each element must be an edge.")
                 p.Add(If(i < kps.Count AndAlso kps(i) IsNot Nothing AndAlso CInt(kps(i)) = SolidEdgeConstants.KeyPointType.igEnd, e.P2, e.P1))
             Next
-            Dim u = Vec.Unit(Vec.Subt(p(1), p(0))), n = Vec.Unit(Vec.Cross(Vec.Subt(p(1), p(0)), Vec.Subt(p(2), p(0))))
-            If Vec.Len(n) = 0 Then Throw New ArgumentException("The three points lie on one line.")
-            If FlipNormal Then n = Vec.Scale(n, -1)
-            Return Put(New RefPlane With {.O = p(0), .U = u, .W = Vec.Cross(n, u), .How = "through " & String.Join(" ", p.Select(Function(x) Vec.Text(x)))})
+            Dim r As New RefPlane
+            r.Through(p, FlipNormal)
+            Return Put(r)
         End Function
     End Class
 
@@ -258,7 +281,8 @@ Namespace SolidEdgePart
     ''' <summary>A sketch: 2D elements on a reference plane, their relations and dimensions, an axis of revolution.</summary>
     Public Class Profile
         Friend ReadOnly Doc As PartDocument
-        Friend ReadOnly Plane As RefPlane
+        ''' <summary>The reference plane the sketch lies on.</summary>
+        Public ReadOnly Plane As RefPlane
         Friend ReadOnly Number As Integer
         Friend ReadOnly Elements As New List(Of Geometry2d)
         Friend AxisLine As Line2d

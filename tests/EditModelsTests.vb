@@ -40,6 +40,7 @@ Public Class EditModelsTests
     <InlineData("Pinion", "intNumberOfTeeth", 19, 26)>
     <InlineData("Gear", "intNumberOfTeeth", 40, 33)>
     <InlineData("Bevel Pinion", "intNumberOfTeeth", 18, 22)>
+    <InlineData("Bevel Gear", "intNumberOfTeeth", 240, 300)>
     <InlineData("Sprocket", "intNumberOfTeeth", 20, 26)>
     <InlineData("Belt Pulley", "dblPitchDiameter", 4, 5)>
     <InlineData("Timing Pulley", "intNumberOfTeeth", 24, 30)>
@@ -60,8 +61,8 @@ Public Class EditModelsTests
             For Each m As Match In Regex.Matches(strNew, "(?m)^Sketch \d+ ""([^""]+)""")
                 Assert.Equal(Shape(strNew, m.Groups(1).Value), Shape(s(1), m.Groups(1).Value))
             Next
-            ' The features too (the bevel's loft keeps the start points it was made with).
-            For Each m As Match In Regex.Matches(strNew, "(?m)^Feature (?!.*LoftedCutout).*$")
+            ' The features and planes too (the bevel's loft keeps the start points it was made with).
+            For Each m As Match In Regex.Matches(strNew, "(?m)^(Feature (?!.*LoftedCutout)|RefPlane ).*$")
                 Assert.Contains(m.Value, s(1))
             Next
             Dim strPattern As String = "Pattern ""Pattern" & strName & """ .* (circular .*)"
