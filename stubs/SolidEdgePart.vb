@@ -111,7 +111,7 @@ Namespace SolidEdgePart
             Return Vec.Add(Vec.Add(O, U, x), W, y)
         End Function
 
-''' <summary>Puts a plane made parallel to another Distance away on side NormalSide (igLeft along the parent's normal, igRight against it).</summary>
+        ''' <summary>Puts a plane made parallel to another Distance away on side NormalSide (igLeft along the parent's normal, igRight against it).</summary>
         Public Sub ModifyParallelDistance(Distance As Double, NormalSide As Integer)
             If Parent Is Nothing Then Throw New InvalidOperationException("The plane was not made parallel to another.")
             O = Vec.Add(Parent.O, Parent.N, If(NormalSide = ReferenceElementConstants.igRight, -Distance, Distance))
