@@ -1097,16 +1097,7 @@ Public Class frmCadEditModels
         sOut.Flange_Creation = sIn.Flange_Creation
         sOut.intNumberOfTeeth = sIn.intNumberOfTeeth
         sOut.strName = sIn.strName
-        sOut.dblBore(sOut) = sIn.dblBore(sIn)
-        sOut.dblBoreChamfer = sIn.dblBoreChamfer
-        sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
-        sOut.dblHubFilletSide(1) = sIn.dblHubFilletSide(1)
-        sOut(1) = sIn(1)
-        sOut.dblHubDiameterSide(2) = sIn.dblHubDiameterSide(2)
-        sOut.dblHubFilletSide(2) = sIn.dblHubFilletSide(2)
-        sOut(2) = sIn(2)
-        sOut.Keyway = sIn.Keyway
-        sOut.Keyway_Position = sIn.Keyway_Position
+        DuplicateHubBore(sIn, sOut)
     End Sub
 
     ''' <summary>
@@ -1135,6 +1126,11 @@ Public Class frmCadEditModels
             If CObj(sOut).Blank_Diameter <> CObj(sIn).Blank_Diameter Then CObj(sOut).Blank_Diameter = CObj(sIn).Blank_Diameter
         End If
         sOut.strName = sIn.strName
+        DuplicateHubBore(sIn, sOut)
+    End Sub
+
+    ''' <summary>The bore, both hubs and keyway, as the copy routines above copy them.</summary>
+    Private Sub DuplicateHubBore(ByVal sIn As HubBore, ByVal sOut As HubBore)
         sOut.dblBore(sOut) = sIn.dblBore(sIn)
         sOut.dblBoreChamfer = sIn.dblBoreChamfer
         sOut.dblHubDiameterSide(1) = sIn.dblHubDiameterSide(1)
