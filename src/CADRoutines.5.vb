@@ -286,10 +286,10 @@ Partial Module CadRoutines
             End If
             muchSmaller = False
 
-            ' XHalf takes the raw Y of the last kept point at the middle index. Below, it decides
-            ' on which side of the chord the closing apex lies.
+            ' XHalf takes the sketch Y of the point at the middle index. Below, it decides on
+            ' which side of the chord the closing apex lies.
             If ndx = Int(Size / 2) Then
-                XHalf = y3
+                XHalf = Y2
             End If
             If ndx = 0 Then
                 Xbegin = X2

@@ -366,7 +366,7 @@ Partial Module CadRoutines
                 'Tell the program that we want to cut
                 colProf = CreateHelix(partModel, objSketch, objHelixAxis, oHelixTooth.dblHelixDiameter, 0, oHelixTooth.intWormThreads,
                                  oHelixTooth.StartPlane, oHelixTooth.dblPlaneOffset * 2, PartFeaturesALL.PlanesCI.Right, oHelixTooth.HelixPlaneName,
-                                 oHelixTooth.dblWormLead, oHelixTooth.Reversed, oHelixTooth.Reversed, oHelixTooth.FlipPlaneDirection,
+                                 oHelixTooth.dblWormLead, oHelixTooth.Reversed, oHelixTooth.Clockwise, oHelixTooth.FlipPlaneDirection,
                                  oHelixTooth.SketchName, oHelixTooth.HelixName, Nothing, dblSFactor, 1)
             End If
             oHelixTooth = Nothing
@@ -456,11 +456,9 @@ Partial Module CadRoutines
         ProcessCustomProperty(S, partModel, "", strGeneric, "New")
         If sk.colJoinedObjects IsNot Nothing Then
 
-            ' The loop reuses the parameter myAP. After the loop it holds the last joined object,
-            ' and that value is the one passed to the bore spline's PartCAD below.
-            For Each myAP In sk.colJoinedObjects
-                Dim CO As Object = myAP.objComponent
-                Dim sk1 As PartFeaturesALL = CO.PartCAD(myAP, False)
+            For Each objJoinedAP As AssyPosition In sk.colJoinedObjects
+                Dim CO As Object = objJoinedAP.objComponent
+                Dim sk1 As PartFeaturesALL = CO.PartCAD(objJoinedAP, False)
                 objSketch = DrawSketch(partModel, sk1.SketchRevolveBase.SketchCI.Entities, sk1.SketchRevolveBase.SketchCI.Plane, Nothing, objAxis, sk1.SketchRevolveBase.SketchCI.SketchName, sk1.SketchRevolveBase.Axis, dblSFactor, 0, False)
                 If objAxis Is Nothing Then
                     ' With no axis the joined part is extruded evenly to both sides. A depth of 10
@@ -490,21 +488,20 @@ Partial Module CadRoutines
                 If colProf.Count > 0 Then
                     If sk1.Pattern.PatternType = EntitiesCI.PatternType.Circular Then
                         Try
-                            ' Exceptions from this pattern are caught and ignored, and the part
-                            ' continues without it.
                             AID = PatternCircularCI(objCAD, partModel, colProf(1).Name, colProf, objRefAxis.Name, objRefAxis, sk1.Pattern.TeethToPattern, sk1.Pattern.TeethToPatternGoNoGoSector, sk1.Pattern.RepeatIncrement, sk1.Pattern.Name, True, sk1.Pattern.dblPatternRadius * dblSFactor)
                         Catch ex As Exception
+                            MessageBox.Show("The circular pattern could not be created.", "GearTraxSE", MessageBoxButtons.OK)
                         End Try
-                    ElseIf sk.Pattern.PatternType = EntitiesCI.PatternType.Linear Then
+                    ElseIf sk1.Pattern.PatternType = EntitiesCI.PatternType.Linear Then
                         ' Unlike the circular case, an exception here is not caught and leaves
                         ' this function.
                         AID = PatternLinearCI(objCAD, partModel, colProf(1).Name, colProf, objRefAxis.Name, objRefAxis, sk1.Pattern.TeethToPattern, sk1.Pattern.RepeatIncrement * 0.0254, sk1.Pattern.Name)
                     End If
                 End If
-                If myAP.intMateType = MateType.Joined_Part_Side_1 Then
+                If objJoinedAP.intMateType = MateType.Joined_Part_Side_1 Then
                     ' For example, an offset of -12 and a face width of 20 give 12 + 10 = 22.
                     dblLoftBoss = Math.Abs(sk1.SketchExtrudeTooth.Offset) + CO.dblFaceWidth / 2
-                ElseIf myAP.intMateType = MateType.Joined_Part_Side_2 Then
+                ElseIf objJoinedAP.intMateType = MateType.Joined_Part_Side_2 Then
                     dblLoftBoss = Math.Abs(sk1.SketchExtrudeTooth.Offset) + CO.dblFaceWidth / 2
                 End If
                 'create an aux sketch
@@ -537,7 +534,7 @@ Partial Module CadRoutines
                     AID = PatternCircularCI(objCAD, partModel, colProf(1).Name, colProf, "", objAxis, skB.Pattern.TeethToPattern, 0, skB.Pattern.RepeatIncrement, skB.Pattern.Name, True, skB.Pattern.dblPatternRadius * dblSplineSF)
                 End If
             End If
-            If sk.AuxiliarySketch.SketchCI.Entities IsNot Nothing Then
+            If skB.AuxiliarySketch.SketchCI.Entities IsNot Nothing Then
                 objSketch = DrawSketch(partModel, skB.AuxiliarySketch.SketchCI.Entities, skB.AuxiliarySketch.SketchCI.Plane, Nothing, Nothing, skB.AuxiliarySketch.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
                 DeactivateSketch(partModel)
             End If

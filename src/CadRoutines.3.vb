@@ -105,13 +105,17 @@ Partial Module CadRoutines
         strPathAssy = "\" & strAssemblyName
 
         'Create the worm gear model
-        CreatePartInCad(objC, myAP, strPathName, enumPartNumber.GEARNUMBER)
+        If CreatePartInCad(objC, myAP, strPathName, enumPartNumber.GEARNUMBER) = False Then
+            MessageBox.Show(strName & " was Not created Or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
+            frmGearTrax.blnCreatingModel = False
+            Return Nothing
+        End If
 
         'Create the model which will be used to cut the worm wheel
         'also used in the creation of the gear body
         If CreatePartInCad(objC, myAP, strCutterName, enumPartNumber.Cutter) = False Then
-            ' Stop here because the cut below needs the cutter part; the creating-model flag is
-            ' cleared so the form is not left busy.
+            ' Stop here because the cut below needs the cutter part, as it needs the wheel part
+            ' above; the creating-model flag is cleared so the form is not left busy.
             MessageBox.Show(objC.strName & " was Not created Or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
             frmGearTrax.blnCreatingModel = False
             Return Nothing

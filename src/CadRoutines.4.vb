@@ -157,12 +157,13 @@ Partial Module CadRoutines
 
                 'Get the point coordinates we want to use for the points
                 'that will be used to create the splines
-                k = 0
-                r = intLoop
-                z = intInnerLoop
+                r = dblSweepPoints(intInnerLoop, 0)
+                k = dblSweepPoints(intInnerLoop, 2)
+                z = -dblSweepPoints(intInnerLoop, 1)
 
-                ' Each point takes three slots in a row. For curve 1, point 4 and Scale 0.001,
-                ' slots 12 to 14 hold (0.001, 0, 0.004).
+                ' Each point takes three slots in a row, a sweep point (x, y, z) going in as (x, z,
+                ' -y), as CreatePlaneBy3Points places its points: (1, 2, 3) with Scale 0.001 gives
+                ' (0.001, 0.003, -0.002).
                 strPointCoords((intInnerLoop * 3) + 0) = r * Scale
                 strPointCoords((intInnerLoop * 3) + 1) = k * Scale
                 strPointCoords((intInnerLoop * 3) + 2) = z * Scale

@@ -310,10 +310,9 @@ Partial Module CadRoutines
             End If
         Next
 
-        Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
-        Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
-
         If blnIsPart1Found = True And blnIsPart2Found = True Then
+            Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
+            Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
 
             'Find the mating pair of refplanes
             Dim objReference1 As Object = objAssyDoc.CreateReference(objOccurrence1, objPartDoc1.RefPlanes.Item(3))
@@ -430,11 +429,9 @@ Partial Module CadRoutines
             End If
         Next
 
-
-        Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
-        Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
-
         If blnIsPart1Found = True And blnIsPart2Found = True Then
+            Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
+            Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
 
             'Find the mating pair of refplanes
             Dim objReference1 As Object = objAssyDoc.CreateReference(objOccurrence1, objPartDoc1.RefPlanes.Item(3))
@@ -556,10 +553,9 @@ Partial Module CadRoutines
             End If
         Next
 
-        Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
-        Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
-
         If blnIsPart1Found = True And blnIsPart2Found = True Then
+            Dim objPartDoc1 As SolidEdgePart.PartDocument = objOccurrence1.OccurrenceDocument
+            Dim objPartDoc2 As SolidEdgePart.PartDocument = objOccurrence2.OccurrenceDocument
 
             'Find the mating pair of refplanes
             Dim objReference1 As Object = objAssyDoc.CreateReference(objOccurrence1, objPartDoc1.RefPlanes.Item(3))

@@ -43,8 +43,6 @@ Partial Module CadRoutines
     Public Sub InsertAnnotationsPlanetAssemblyNote(ByVal AsText As Boolean)
 
         Dim intDecPlcs As Options.enmDecimalPlaces = objOptions.Decimal_Places
-        objOptions.Decimal_Places = Options.enmDecimalPlaces.Normal
-        objOptions.Decimal_Places = intDecPlcs
 
         Dim objAssy As AssyPosition = objActivePosition
         Dim strCurString As String = ""
@@ -53,7 +51,10 @@ Partial Module CadRoutines
         If objAssy Is Nothing Then
             Exit Sub
         Else
+            ' The note text is built at Normal precision.
+            objOptions.Decimal_Places = Options.enmDecimalPlaces.Normal
             Dim strNote() As String = objAssy.GetPlanetAssemblyNoteText()
+            objOptions.Decimal_Places = intDecPlcs
 
             objCAD = DirectCast(CadRoutines.GetCAD(), SolidEdgeFramework.Application)
             Dim objDraft As DraftDocument
@@ -153,13 +154,16 @@ Partial Module CadRoutines
 
     Public Sub InsertAnnotationsGearAssemblyNote(ByVal AsText As Boolean)
         Dim intDecPlcs As Options.enmDecimalPlaces = objOptions.Decimal_Places
-        objOptions.Decimal_Places = Options.enmDecimalPlaces.Normal
-        objOptions.Decimal_Places = intDecPlcs
 
         Dim objActiveAssy As AssyPosition = objActivePosition
         Dim strCurString As String = ""
 
+        ' With no active assembly position, the method returns without a message.
+        If objActiveAssy Is Nothing Then Exit Sub
+        ' The note text is built at Normal precision.
+        objOptions.Decimal_Places = Options.enmDecimalPlaces.Normal
         Dim strNote() As String = objActiveAssy.GetAssemblyNoteText()
+        objOptions.Decimal_Places = intDecPlcs
         ' A note with one line or fewer is treated as having no gear mate, and nothing is
         ' inserted.
         If strNote.Length <= 1 Then
@@ -216,6 +220,7 @@ Partial Module CadRoutines
         Dim objActiveAssy As AssyPosition = objActivePosition
         Dim strCurString As String = ""
 
+        If objActiveAssy Is Nothing Then Exit Sub
         Dim strNote() As String = objActiveAssy.GetSplineAssemblyNoteText()
         ' The same one-line rule applies to the spline note, with the same message text.
         If strNote.Length <= 1 Then

@@ -61,6 +61,7 @@ Module CreateModelsGTX
                             Dim ShrinkDiametralPitch As Double = .dblDiametralPitch
                             Dim ShrinkPressureAngle As Double = .dblPressureAngle
                             Dim ShrinkMajorDiameter As Double = .dblMajorDiameter
+                            Dim ShrinkAddendum As Double = .dblAddendum
                             Dim ShrinkGear_Standard As Spur.Standards = .Gear_Standard
                             Dim ShrinkName As String = .strName
                             ' The name carries the rate, so a part named G1 with a rate of 0.01
@@ -98,6 +99,8 @@ Module CreateModelsGTX
                             .Gear_Standard = ShrinkGear_Standard
                             .dblDiametralPitch = ShrinkDiametralPitch
                             .dblPressureAngle = ShrinkPressureAngle
+                            .dblMajorDiameter = ShrinkMajorDiameter
+                            .dblAddendum = ShrinkAddendum
                             .strName = ShrinkName
                             objAP.strComponentName = .strName
 
@@ -559,7 +562,8 @@ Module CreateModelsGTX
         End If
 
         ' This is the placement pass. Occurrence names follow <part>-<instance>@<assembly>, and
-        ' the unfix and mate calls below build names in that form.
+        ' the unfix and mate calls below build names in that form, but for the cycloidal mates,
+        ' which find the occurrences by the CAD's own names, <file>.par:<instance>.
         For Each myAssyPosition As AssyPosition In objAssemblyGearTeq.colAssyPositions
             objC = myAssyPosition.objComponent
 
@@ -622,7 +626,7 @@ Module CreateModelsGTX
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
-                UnfixPartCad(objCadAssy, objC.strName & "_screw-1@" & strAssyName)
+                UnfixPartCad(objCadAssy, objC.strName & "_nut-1@" & strAssyName)
 
                 strFilePath = strModelpath & objC.strName & "_screw" & strPartExtension
 
@@ -874,7 +878,7 @@ Module CreateModelsGTX
                                     End If
 
                                     Dim blnReverseDirection As Boolean = False
-                                    If objWorm.Direction_Gear = WormGearSet.CreateWormWheel.Both_models_and_assembly Then blnReverseDirection = True
+                                    If objWorm.Direction_Gear = WormGearSet.Direction.Right_Hand Then blnReverseDirection = True
 
                                     AddCadHelicalToWormMates(objCadAssy, objOpt.intNumberOfTeeth, objWorm.intThreads,
                                                      (myAssyPosition.dblY) * dblCadScaling, dblGearAngle,
@@ -951,7 +955,7 @@ Module CreateModelsGTX
                     ElseIf TypeOf objC Is CycloidalSet Then
 
                         With DirectCast(objC, CycloidalSet)
-                            AddCadCycloidalMates(objCadAssy, DirectCast(objC, CycloidalSet), .strName & "Lobes-1@" & strAssyName, .strName & "Pins-1@" & strAssyName, DirectCast(objC, CycloidalSet).intLobes + 1 _
+                            AddCadCycloidalMates(objCadAssy, DirectCast(objC, CycloidalSet), .strName & "Lobes.par:1", .strName & "Pins.par:1", DirectCast(objC, CycloidalSet).intLobes + 1 _
                                                 , DirectCast(objC, CycloidalSet).intLobes, DirectCast(objC, CycloidalSet).dblEccentricRadius)
                         End With
 
@@ -1155,9 +1159,10 @@ Module CreateModelsGTX
             End Select
         Next
 
-        ' A failed save is dropped without a message.
         Try
-            SaveCadAssembly(objCadAssy, strModelpath & strAssyName)
+            If SaveCadAssembly(objCadAssy, strModelpath & strAssyName) = False Then
+                MessageBox.Show(strAssyName & " was not saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
+            End If
         Catch ex As Exception
 
         End Try

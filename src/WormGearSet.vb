@@ -537,8 +537,7 @@ Public Class WormGearSet
                     .dblHelixAngle = dblWormHelixAngle
                     .dblPlaneOffset = h + mx
                     .dblYc = -(h + mx)
-                    ' The helix routine takes Reversed for the hand as well: True cuts right hand.
-                    .Reversed = Direction_Gear = Direction.Right_Hand
+                    .Clockwise = Direction_Gear = Direction.Right_Hand
                 End With
             End If
         Else

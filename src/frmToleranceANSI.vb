@@ -245,6 +245,8 @@ Public Class frmToleranceANSI
         'Release the device context
         frmGraphic.ReleaseHdc(dc1)
         memoryGraphic.ReleaseHdc(dc2)
+        frmGraphic.Dispose()
+        memoryGraphic.Dispose()
 
     End Sub
 

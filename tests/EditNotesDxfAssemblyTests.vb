@@ -68,7 +68,10 @@ Public Class EditNotesDxfAssemblyTests
             Dim objDraft = NewDraft()
             objActiveComponent = objSpurGear
             objActivePosition = objAPSpurGear
+            ' The note is written at Normal precision whatever the user's setting, which it keeps.
+            objOptions.Decimal_Places = Options.enmDecimalPlaces.High
             frm.mnuNoteGear.PerformClick()
+            Assert.Equal(Options.enmDecimalPlaces.High, objOptions.Decimal_Places)
             ' 20 and 40 teeth at 10 diametral pitch: (2 + 4) / 2 = 3.
             Assert.Contains("| OPERATING CENTER DISTANCE: 3.0000 in", Saved(objDraft))
 
@@ -85,6 +88,7 @@ Public Class EditNotesDxfAssemblyTests
             frm.mnuNoteSpline.PerformClick()
             Assert.Contains("| INTERNAL: " & objSplineINT.Designation, Saved(objDraft))
         Finally
+            objOptions.Decimal_Places = Options.enmDecimalPlaces.Normal
             objAssemblyGearTeq.Mode_Planet = Options.PlanetMode.NotPlanet
             objAssemblyGearTeq.intPlanets = 0
             objActiveComponent = Nothing
@@ -102,6 +106,12 @@ Public Class EditNotesDxfAssemblyTests
             ' A sprocket's own position has no gear mate, so its note has only its heading line.
             objActivePosition = PositionOf(objSprocket01)
             Assert.Contains("does not contain a spur component", Answering("", DialogResult.OK, Sub() InsertAnnotationsGearAssemblyNote(True)).Single)
+            ' With no position active, the gear and spline notes insert nothing.
+            objActivePosition = Nothing
+            Dim objDraft = NewDraft()
+            InsertAnnotationsGearAssemblyNote(True)
+            InsertAnnotationsSplineAssembly(True)
+            Assert.DoesNotContain("TextBox", Saved(objDraft))
         Finally
             objActivePosition = Nothing
         End Try
@@ -184,6 +194,14 @@ Public Class EditNotesDxfAssemblyTests
             ' 3 in between the axes, 0.0762 m.
             Assert.Contains("origin=(0.0762, 0, 0)", strAssy)
             Assert.Matches("Relation3d 2 Gear .*ratio=40:20", strAssy)
+            ' A second gear is found by its own instance number; in an empty assembly no part is found.
+            AddToAssemblyComponentSE(Cad, objCadAssy, strDir & "Gear.par", "Gear", 0, 0.1, 0, 0, 0, 0, 0, "Z"c)
+            AddCadGearMates(objCadAssy, 20, 40, 0, 0, 0, 0, "Pinion", 1, "Gear", 2, "", "Assy")
+            Assert.True(SaveCadAssembly(objCadAssy, strDir & "Assy"))
+            Assert.Matches("Gear Occurrence ""Pinion.par:1"" .*Occurrence ""Gear.par:2"" .*ratio=20:40", File.ReadAllText(strDir & "Assy.asm"))
+            objCadAssy = StartNewAssembly(Cad, objSpurPinion.LengthUnits)
+            AddCadGearMates(objCadAssy, 40, 20, 0, 0, 0, 0, "Gear", 1, "Pinion", 1, "", "Assy")
+            Assert.Equal(0, objCadAssy.Relations3d.Count)
         Finally
             objOptions.Template_File_for_Assembly = strSaved
             objCadAssy = Nothing

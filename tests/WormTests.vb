@@ -153,6 +153,9 @@ Public Class WormTests
         Dim strSaved As String = objOptions.Template_File_for_Assembly
         Try
             objOptions.Template_File_for_Assembly = ""
+            ' A wheel that cannot be saved (its folder is a file) stops the cut before anything else is made.
+            File.WriteAllText(Path.Combine(strDir, "file"), "")
+            Assert.Equal({"Worm01_wheel was Not created Or saved in CAD."}, Answering("", DialogResult.OK, Sub() CreateAdvanceWormGearRev1(New WormGearSet With {.Wheel_Cut_Method = WormGearSet.CutMethod.Cavity}, Nothing, "", Path.Combine(strDir, "file"))))
             Dim colTexts As List(Of String) = Answering("", DialogResult.OK, Sub() CreateAdvanceWormGearRev1(New WormGearSet With {.Wheel_Cut_Method = WormGearSet.CutMethod.Cavity}, Nothing, "", strDir))
             Assert.Equal({"Template for the assembly is empty. Specify a template in the GearTrax Options tab.", "GearTraxSE was Not able to start the assembly."}, colTexts)
             Assert.DoesNotContain("ToothCavity", File.ReadAllText(Path.Combine(strDir, "Worm01_wheel.par")))
