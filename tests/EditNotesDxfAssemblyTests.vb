@@ -194,13 +194,19 @@ Public Class EditNotesDxfAssemblyTests
             ' 3 in between the axes, 0.0762 m.
             Assert.Contains("origin=(0.0762, 0, 0)", strAssy)
             Assert.Matches("Relation3d 2 Gear .*ratio=40:20", strAssy)
-            ' A second gear is found by its own instance number; in an empty assembly no part is found.
+            ' Each mate routine finds a second gear by its own instance number; in an empty assembly no part is found.
             AddToAssemblyComponentSE(Cad, objCadAssy, strDir & "Gear.par", "Gear", 0, 0.1, 0, 0, 0, 0, 0, "Z"c)
-            AddCadGearMates(objCadAssy, 20, 40, 0, 0, 0, 0, "Pinion", 1, "Gear", 2, "", "Assy")
-            Assert.True(SaveCadAssembly(objCadAssy, strDir & "Assy"))
-            Assert.Matches("Gear Occurrence ""Pinion.par:1"" .*Occurrence ""Gear.par:2"" .*ratio=20:40", File.ReadAllText(strDir & "Assy.asm"))
-            objCadAssy = StartNewAssembly(Cad, objSpurPinion.LengthUnits)
-            AddCadGearMates(objCadAssy, 40, 20, 0, 0, 0, 0, "Gear", 1, "Pinion", 1, "", "Assy")
+            For intEmpty As Integer = 0 To 1
+                AddCadGearMates(objCadAssy, 20, 40, 0, 0, 0, 0, "Pinion", 1, "Gear", 2, "", "Assy")
+                AddCadFaceGearMates(objCadAssy, 20, 40, 0, 0, 0, 0, "Pinion", 1, "Gear", 2, "Assy")
+                AddCadHelicalToWormMates(objCadAssy, 20, 40, 0, 0, "Pinion", 1, "Gear", 2, "", "Assy", False)
+                If intEmpty = 1 Then Exit For
+                Assert.True(SaveCadAssembly(objCadAssy, strDir & "Assy"))
+                Dim colMates = Text.RegularExpressions.Regex.Matches(File.ReadAllText(strDir & "Assy.asm"), "(?m)^Relation3d (\d+) \w+ Occurrence ""Pinion.par:1"" .*$")
+                Assert.Equal({"4", "5", "6", "7"}, colMates.Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value))
+                Assert.All(colMates.Cast(Of Text.RegularExpressions.Match), Sub(m) Assert.Contains("Occurrence ""Gear.par:2""", m.Value))
+                objCadAssy = StartNewAssembly(Cad, objSpurPinion.LengthUnits)
+            Next
             Assert.Equal(0, objCadAssy.Relations3d.Count)
         Finally
             objOptions.Template_File_for_Assembly = strSaved

@@ -154,6 +154,7 @@ Public Class SpurTests
             Assert.Equal(Spur.AGMA.AGMA_2015_A8, p.AGMA_Class)
             Assert.True(frm.boxANSIAGMA20151A01.Enabled And Not frm.boxANSIAGMA2000A88.Enabled)
             Assert.Equal("0.00067", frm.txtSingleFlankDeviationTol.Text)
+            Assert.Equal(p.Helix_Tolerance_Total, frm.txtHelixToleranceTotal.Text)
             ' Q10 → A7: Fr = 32 µm; code C: 2 Fr tan 20° × 1.4² = 0.00180.
             frm.cboAGMAClass.SelectedItem = frmToleranceANSI.AGMA.AGMA_Q10
             frm.cboToothThicknessToleranceCode.SelectedItem = "C"
