@@ -125,6 +125,8 @@ Partial Module CadRoutines
         Default1.objCadAssy = StartNewAssembly(objCAD, objC.LengthUnits.ToString)
         If Default1.objCadAssy Is Nothing Then
             MsgBox("GearTraxSE was Not able to start the assembly.", vbInformation)
+            Call CloseCadDoc(objCAD, "Cutter" & Default1.strPartExtension)
+            frmGearTrax.blnCreatingModel = False
             Return Nothing
         End If
 
