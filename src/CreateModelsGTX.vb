@@ -562,7 +562,7 @@ Module CreateModelsGTX
         End If
 
         ' This is the placement pass. Occurrence names follow <part>-<instance>@<assembly>, and
-        ' the unfix and mate calls below build names in that form, but for the cycloidal mates,
+        ' the unfix and mate calls below build names in that form, except the cycloidal mates,
         ' which find the occurrences by the CAD's own names, <file>.par:<instance>.
         For Each myAssyPosition As AssyPosition In objAssemblyGearTeq.colAssyPositions
             objC = myAssyPosition.objComponent
