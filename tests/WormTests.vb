@@ -46,6 +46,9 @@ Public Class WormTests
         Assert.Equal(2.0, Inches(s, "Pattern ""ToothPattern""", "radius"), 4)
         Assert.Equal(2.625, Prop(s, "Center Distance"), 4)
         Assert.Equal(4.35, Prop(s, "Gear Outside Diameter"), 3)
+        ' A non-enveloping wheel is cut by a helix run from its start, in the set's hand.
+        s = PartListing(New WormGearSet With {.Enveloping_System = WormGearSet.EnvelopingSystem.Non_Enveloping}, 1)
+        Assert.Matches("HelixCutout ""ToothHelix"" .*from=igStart .*hand=igRight", s)
     End Sub
 
     <Fact>
