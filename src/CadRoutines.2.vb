@@ -470,7 +470,7 @@ Partial Module CadRoutines
                 Dim holdPlane As Object = Nothing
                 If sk.SketchExtrudeTooth IsNot Nothing Then
                     If sk1.SketchExtrudeTooth.Offset = 0 Then
-                        objSketch = DrawSketch(partModel, sk1.SketchExtrudeTooth.SketchCI.Entities, sk1.SketchExtrudeTooth.SketchCI.Plane, Nothing, objAxis, sk.SketchExtrudeTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
+                        objSketch = DrawSketch(partModel, sk1.SketchExtrudeTooth.SketchCI.Entities, sk1.SketchExtrudeTooth.SketchCI.Plane, Nothing, objAxis, sk1.SketchExtrudeTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
                     Else
                         Dim strFieldPlane As String = strPlane(partModel, sk1.SketchExtrudeTooth.SketchCI.Plane.GetHashCode)
                         Dim FieldPlane As Object = GetPlaneObjectByName(partModel, strFieldPlane)

@@ -139,8 +139,9 @@ Public Class SplineTests
         Assert.Equal(1.5, Body(s, 1, 1), 4)
         Dim strPlane As String = Regex.Match(s, """SketchToothSpline"" on RefPlane ""(\w+)""").Groups(1).Value
         Assert.Equal(0.0254, Val(Regex.Match(s, "RefPlane \d+ """ & strPlane & """ .*origin=\(\S+ (\S+),").Groups(1).Value), 6)
-        ' A joined rack keeps its own linear pattern on the gear's part.
-        s = MatedListing(g, New AssyPosition With {.objComponent = g}, New Spur With {.External_Internal_Rack = Spur.ExternalInternalRack.Rack}, MateType.Joined_Part_Side_1)
+        ' A joined rack keeps its own tooth sketch name and linear pattern on the gear's part.
+        s = MatedListing(g, New AssyPosition With {.objComponent = g}, New Spur With {.strName = "Rack", .External_Internal_Rack = Spur.ExternalInternalRack.Rack}, MateType.Joined_Part_Side_1)
+        Assert.Matches("Sketch \d+ ""SketchToothRack"" ", s)
         Assert.Contains("Pattern ""TeethPattern"" model 1 refs [ExtrudedCutout", s)
     End Sub
 
