@@ -227,7 +227,8 @@ Public Class frmToleranceANSI
         ' Create graphic of form window
         Dim frmGraphic As Graphics = Me.CreateGraphics()
 
-        ' Set image address
+        ' Set image address; the clipboard takes the new image in place of the last one
+        If m_Image IsNot Nothing Then m_Image.Dispose()
         m_Image = New Bitmap(Me.Width, Me.Height, frmGraphic)
 
         ' Copy Graphic from Form1
