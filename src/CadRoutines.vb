@@ -1,7 +1,7 @@
 Imports SolidEdgeAssembly.ConstraintTypeConstants
 Imports Microsoft.Win32
 <Serializable>
-Module CadRoutines
+Partial Module CadRoutines
 
     Private objCAD As SolidEdgeFramework.Application
 
