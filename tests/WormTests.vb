@@ -120,7 +120,7 @@ Public Class WormTests
     End Sub
     <Fact>
     Public Sub CavityPathCutsTheWheelStepByStepTurningTheHobByTheRatio()
-        ' The issue's set: 36 teeth, 2 threads; Medium precision gives 15 cuts.
+        ' A set of 36 teeth, 2 threads; Medium precision gives 15 cuts.
         Dim w As New WormGearSet With {.intNumberOfTeeth = 36, .intThreads = 2, .Wheel_Cut_Method = WormGearSet.CutMethod.Cavity}
         Dim strTemplate As String = NewPath("template.asm")
         File.WriteAllText(strTemplate, "")
