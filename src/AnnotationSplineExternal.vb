@@ -26,9 +26,9 @@ Public Class AnnotationSplineExternal
     <Category("Annotation Selector")> Public Property GoNoGo_Gage As Boolean = True
 
     Public Function CreateAnnotationStringEXT(ByVal strHeader As String, ByVal blnLegacyGearTrax As Boolean) As String
-        Dim n As Boolean = Not blnLegacyGearTrax
+        Dim blnNotLegacy As Boolean = Not blnLegacyGearTrax
         Dim items(,) As Object = {{Designation, "Designation:", "Designation"}, {Number_of_Teeth, "Teeth:", "Number of Teeth"},
-            {Spline_Pitch, "Spline Pitch:", "Spline Pitch"}, {Module_ And n, "Module:", "Module"},
+            {Spline_Pitch, "Spline Pitch:", "Spline Pitch"}, {Module_ And blnNotLegacy, "Module:", "Module"},
             {Pressure_Angle, "Pressure Angle:", "Pressure Angle"}, {Standard, "Standard:", "Standard"}, {Standard, "Root and Fit:", "Root and Fit"},
             {Pitch_Diameter, "Pitch Diameter:", "Pitch Diameter"}, {Base_Diameter, "Base Diameter:", "Base Diameter"},
             {Major_Diameter, "Major Dia Max:", "Diameter Major Maximum"}, {Major_Diameter, "Major Dia Min:", "Diameter Major Minimum"},
@@ -40,13 +40,13 @@ Public Class AnnotationSplineExternal
             {Pin_Measurement, "Over Pins Min:", "Measurement Over Pins Act Min"}, {Pin_Measurement, "Over Pins Eff Max:", "Measurement Over Pins Eff Max"},
             {Chordal_Measurement, "Span Max/Min:", "Chordal Measurement"}, {Chordal_Measurement, "Span Teeth:", "Chordal Measurement Teeth to Gage Over"},
             {Fillet_and_Chamfer, "Fillet Radius Min:", "Fillet Radius Minimum"}, {Fillet_and_Chamfer, "Chamfer Height:", "Chamfer Height"},
-            {Classes, "Tolerance Class:", "Tolerance Class"}, {Classes And n, "Fit Class:", "Spline Fit Class"},
+            {Classes, "Tolerance Class:", "Tolerance Class"}, {Classes And blnNotLegacy, "Fit Class:", "Spline Fit Class"},
             {Clearances, "Form Clearance:", "Form Clearance"}, {Clearances, "Eff Clearance Min:", "Clearance Effective Minimum"},
-            {DIN_Tolerances And n, "Tolerance Grade:", "Tolerance Grade"}, {DIN_Tolerances And n, "Deviation:", "Deviation"},
-            {DIN_Tolerances And n, "Making (DIN):", "Manufacturing Method DIN"}, {DIN_Tolerances And n, "As:", "As"},
-            {DIN_Tolerances And n, "Tact:", "Tact"}, {DIN_Tolerances And n, "Teff:", "Teff"}, {DIN_Tolerances And n, "TG:", "TG"},
-            {Classes And n, "Tol Class JIS:", "Tolerance Class JIS"}, {Classes And n, "Fit Class JIS:", "Spline Fit Class JIS"},
-            {GoNoGo_Gage And n, "Gage Pin Diameter:", "Pin Diameter GoNoGo"}, {GoNoGo_Gage And n, "Gage Over Pins:", "Measurement Over Pins GoNoGo"}}
+            {DIN_Tolerances And blnNotLegacy, "Tolerance Grade:", "Tolerance Grade"}, {DIN_Tolerances And blnNotLegacy, "Deviation:", "Deviation"},
+            {DIN_Tolerances And blnNotLegacy, "Making (DIN):", "Manufacturing Method DIN"}, {DIN_Tolerances And blnNotLegacy, "As:", "As"},
+            {DIN_Tolerances And blnNotLegacy, "Tact:", "Tact"}, {DIN_Tolerances And blnNotLegacy, "Teff:", "Teff"}, {DIN_Tolerances And blnNotLegacy, "TG:", "TG"},
+            {Classes And blnNotLegacy, "Tol Class JIS:", "Tolerance Class JIS"}, {Classes And blnNotLegacy, "Fit Class JIS:", "Spline Fit Class JIS"},
+            {GoNoGo_Gage And blnNotLegacy, "Gage Pin Diameter:", "Pin Diameter GoNoGo"}, {GoNoGo_Gage And blnNotLegacy, "Gage Over Pins:", "Measurement Over Pins GoNoGo"}}
         Return AnnotationElliptical.AnnotationLines(items, strHeader)
     End Function
 End Class

@@ -26,9 +26,9 @@ Public Class AnnotationSplineInternal
     <Category("Annotation Selector")> Public Property GoNoGo_Gage As Boolean = True
 
     Public Function CreateAnnotationStringINT(ByVal strHeader As String, ByVal blnLegacyGearTrax As Boolean) As String
-        Dim n As Boolean = Not blnLegacyGearTrax
+        Dim blnNotLegacy As Boolean = Not blnLegacyGearTrax
         Dim items(,) As Object = {{Designation, "Designation:", "Designation"}, {Number_of_Teeth, "Teeth:", "Number of Teeth"},
-            {Spline_Pitch, "Spline Pitch:", "Spline Pitch"}, {Module_ And n, "Module:", "Module"},
+            {Spline_Pitch, "Spline Pitch:", "Spline Pitch"}, {Module_ And blnNotLegacy, "Module:", "Module"},
             {Pressure_Angle, "Pressure Angle:", "Pressure Angle"}, {Standard, "Standard:", "Standard"}, {Standard, "Root and Fit:", "Root and Fit"},
             {Pitch_Diameter, "Pitch Diameter:", "Pitch Diameter"}, {Base_Diameter, "Base Diameter:", "Base Diameter"},
             {Major_Diameter, "Major Dia Max:", "Diameter Major Maximum"}, {Major_Diameter, "Major Dia Min:", "Diameter Major Minimum"},
@@ -40,13 +40,13 @@ Public Class AnnotationSplineInternal
             {Pin_Measurement, "Between Pins Min:", "Measurement Between Pins Act Min"}, {Pin_Measurement, "Between Pins Eff:", "Measurement Between Pins Eff Max"},
             {Chordal_Measurement, "Span Max/Min:", "Chordal Measurement"}, {Chordal_Measurement, "Span Spaces:", "Chordal Measurement Teeth to Gage Over"},
             {Fillet_and_Corner, "Fillet Radius Min:", "Fillet Radius Minimum"}, {Fillet_and_Corner, "Corner Clearance:", "Corner Clearance"},
-            {Classes, "Tolerance Class:", "Tolerance Class"}, {Classes And n, "Fit Class:", "Spline Fit Class"},
-            {Clearances, "Form Clearance:", "Form Clearance"}, {Clearances And n, "Blank Diameter:", "Blank Diameter"},
-            {DIN_Tolerances And n, "Tolerance Grade:", "Tolerance Grade"}, {DIN_Tolerances And n, "Deviation:", "Deviation"},
-            {DIN_Tolerances And n, "Making (DIN):", "Manufacturing Method DIN"}, {DIN_Tolerances And n, "Ae:", "As"},
-            {DIN_Tolerances And n, "Tact:", "Tact"}, {DIN_Tolerances And n, "Teff:", "Teff"}, {DIN_Tolerances And n, "TG:", "TG"},
-            {Classes And n, "Tol Class JIS:", "Tolerance Class JIS"}, {Classes And n, "Fit Class JIS:", "Spline Fit Class JIS"},
-            {GoNoGo_Gage And n, "Gage Pin Diameter:", "Pin Diameter GoNoGo"}, {GoNoGo_Gage And n, "Gage Over Pins:", "Measurement Over Pins GoNoGo"}}
+            {Classes, "Tolerance Class:", "Tolerance Class"}, {Classes And blnNotLegacy, "Fit Class:", "Spline Fit Class"},
+            {Clearances, "Form Clearance:", "Form Clearance"}, {Clearances And blnNotLegacy, "Blank Diameter:", "Blank Diameter"},
+            {DIN_Tolerances And blnNotLegacy, "Tolerance Grade:", "Tolerance Grade"}, {DIN_Tolerances And blnNotLegacy, "Deviation:", "Deviation"},
+            {DIN_Tolerances And blnNotLegacy, "Making (DIN):", "Manufacturing Method DIN"}, {DIN_Tolerances And blnNotLegacy, "Ae:", "As"},
+            {DIN_Tolerances And blnNotLegacy, "Tact:", "Tact"}, {DIN_Tolerances And blnNotLegacy, "Teff:", "Teff"}, {DIN_Tolerances And blnNotLegacy, "TG:", "TG"},
+            {Classes And blnNotLegacy, "Tol Class JIS:", "Tolerance Class JIS"}, {Classes And blnNotLegacy, "Fit Class JIS:", "Spline Fit Class JIS"},
+            {GoNoGo_Gage And blnNotLegacy, "Gage Pin Diameter:", "Pin Diameter GoNoGo"}, {GoNoGo_Gage And blnNotLegacy, "Gage Over Pins:", "Measurement Over Pins GoNoGo"}}
         Return AnnotationElliptical.AnnotationLines(items, strHeader)
     End Function
 End Class

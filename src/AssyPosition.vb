@@ -146,8 +146,8 @@ Public Class AssyPosition
     Public Function GetSplineAssemblyNoteText() As String()
         If Not (TypeOf objComponent Is SplineExternal Or TypeOf objComponent Is SplineInternal) Then Return New String() {"SPLINE FIT DATA"}
         Return New String() {"SPLINE FIT DATA",
-            CadCase("External: ") & objSplineEXT.Designation.ToString,
-            CadCase("Internal: ") & objSplineINT.Designation.ToString,
+            CadCase("External: ") & objSplineEXT.Designation,
+            CadCase("Internal: ") & objSplineINT.Designation,
             CadCase("Minimum effective clearance: ") & objSplineEXT.Clearance_Effective_Minimum.ToString & " " & objSplineEXT.LengthUnits}
     End Function
 End Class

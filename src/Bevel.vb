@@ -287,7 +287,7 @@ Public Class Bevel
         End Get
     End Property
 
-    ' The module in the part's units, and the inch in the part's units.
+    ' The module in the part's units.
     Private ReadOnly Property mU As Double
         Get
             Return UnitsPerInch / dblDiametralPitch

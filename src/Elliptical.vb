@@ -82,7 +82,7 @@ Public Class Elliptical
     Public ReadOnly Property Major_Radius As Double
         Get
             ' E(ε) = ∫ √(1 − ε² sin² θ) dθ over 0..π/2, by Simpson's rule.
-            Dim n As Integer = 200, h As Double = Math.PI / 2 / n, s As Double = 0
+            Dim n As Integer = 200, h As Double = PiOver2 / n, s As Double = 0
             For i As Integer = 0 To n
                 Dim f As Double = Math.Sqrt(1 - (Eccentricity * Math.Sin(i * h)) ^ 2)
                 s += f * If(i = 0 Or i = n, 1, If(i Mod 2 = 1, 4, 2))

@@ -56,12 +56,12 @@ Public Class GearBelt
     Public Sub New()
         dblBore(Me) = 0.375
         dblHubDiameterSide(2) = 1
-        Me(2) = 0.375
+        dblHubProjectionSide(2) = 0.375
     End Sub
 
     ' Column i of the table in part units.
     Private Function T(ByVal i As Integer) As Double
-        Return m_Table(Belt_Pitch, i) * If(i = 2, 1, If(Units = ciUnits.Inches, 1, 25.4))
+        Return m_Table(Belt_Pitch, i) * If(i = 2, 1, UnitsPerInch)
     End Function
 
     Public Property intNumberOfTeeth As Integer

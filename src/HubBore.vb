@@ -46,7 +46,7 @@ Public MustInherit Class HubBore
         End Get
     End Property
 
-    ''' <summary>The bore diameter of objOwner, the component that holds this data.</summary>
+    ''' <summary>The bore diameter; callers pass the component itself as objOwner.</summary>
     Public Property dblBore(ByVal objOwner As Object) As Double
         Get
             Return m_dblBore

@@ -56,7 +56,7 @@ Public Class Sprocket
     Public Sub New()
         dblBore(Me) = 0.75
         dblHubDiameterSide(1) = 2
-        Me(1) = 0.75
+        dblHubProjectionSide(1) = 0.75
     End Sub
 
     Private ReadOnly Property Row As Integer

@@ -185,7 +185,7 @@ Public Class Spur
                 If i < 4 Then m_dblFree(i) *= f
                 If i < 2 Then m_dblITR(i) *= f
                 If i Mod 3 > 0 Then m_dblMod(i) *= f
-                If i = 1 Or i = 2 Then dblHubDiameterSide(i) *= f : dblHubFilletSide(i) *= f : Me(i) *= f
+                If i = 1 Or i = 2 Then dblHubDiameterSide(i) *= f : dblHubFilletSide(i) *= f : dblHubProjectionSide(i) *= f
             Next
         End Set
     End Property
@@ -1130,7 +1130,7 @@ Public Class Spur
     <Category("Tolerance DIN 3967")>
     Public ReadOnly Property Tooth_Thickness_Tolerance As Double
         Get
-            Return R(ToU(m_Tsn(Series_Tolerance - 21, DinColumn)))
+            Return R(ToU(m_Tsn(Series_Tolerance - DIN3967Tolerance.Series_21, DinColumn)))
         End Get
     End Property
 #End Region
