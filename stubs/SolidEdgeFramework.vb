@@ -122,7 +122,7 @@ Namespace SolidEdgeFramework
             End Get
         End Property
 
-        ''' <summary>Closes the document (what was saved stays saved); the newest one left becomes active.</summary>
+        ''' <summary>Closes the document (what was saved stays saved); if it was the active one, the newest one left becomes active.</summary>
         Public Sub Close(Optional SaveChanges As Object = Nothing)
             If Not App.Documents.List.Remove(Me) Then Throw New InvalidOperationException("The document is not open.")
             If App.Documents.Active Is Me Then App.Documents.Active = App.Documents.List.LastOrDefault()

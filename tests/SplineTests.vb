@@ -3,7 +3,7 @@ Imports GearTraxSE.Tests.SprocketPulleyTests
 Imports GearTraxSE.Spline
 
 Public Class SplineTests
-    ' A gear whose part has a spline as bore (sk.objBore) or joined; the program never sets these (reported).
+    ' A gear whose part has a spline as bore (sk.objBore) or joined to it.
     ' Puts objComponent in the assembly, mated to the parent position as the mate says, while the part is built.
     Private Shared Function MatedListing(ByVal objPart As Spur, ByVal apPart As AssyPosition, ByVal objComponent As Object, ByVal mate As MateType) As String
         Dim ap As New AssyPosition With {.objComponent = objComponent, .objParentAssyPosition = apPart, .Mate_Type = mate}

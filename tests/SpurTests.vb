@@ -129,7 +129,7 @@ Public Class SpurTests
         Assert.Equal({"0.00067", "0.00197", "0.00091", "0.00102", "", ""}, {g.Single_Pitch_Deviation_Tolerance,
             g.Cumulative_Pitch_Deviation_Tolerance, g.Profile_Tolerance_Total, g.Helix_Tolerance_Total, g.Radial_Runout, g.Tolerance_Tooth_Thickness})
         ' AGMA 2000-A88 Q classes rest on the correlation A = 17 - Q (AGMA 2015-1-A01 annex A) applied to the 2015
-        ' equations, as the program documents; 2000-A88's own equations were not available to check. Q8 → A9:
+        ' equations, as the program documents. Q8 → A9:
         ' runout 0.9 FpT = 64 µm, pitch 24 µm. Thickness codes (the program's rule): 2 Fr tan α for A, ×1.4 a letter.
         g.AGMA_Class = Spur.AGMA.AGMA_Q8
         Assert.Equal({"0.00252", "0.00094", ""}, {g.Radial_Runout, g.Pitch_Variation, g.Single_Pitch_Deviation_Tolerance})
