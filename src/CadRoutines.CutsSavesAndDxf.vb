@@ -76,7 +76,7 @@ Partial Module CadRoutines
 
         Dim strAssemblyName As String
         Dim strCutterName As String
-        Dim dblGearOD As Double
+        Dim dblWheelLead As Double
         Dim insGear As Double
         Dim intInvolutePrecision As Short
         Dim strPathName As String
@@ -139,7 +139,7 @@ Partial Module CadRoutines
 
         ' Converts model lengths into CAD units, so every length passed to the cut below is
         ' already scaled.
-        dblScale = GetCadScaling(objC) 'scale (1=mm 25.4=inch)
+        dblScale = GetCadScaling(objC) ' metres per inch; GetCadScaling always returns 0.0254
 
         ' The wheel goes in at the origin with no extra rotation; the cut is positioned relative
         ' to it.
@@ -148,40 +148,40 @@ Partial Module CadRoutines
         End If
 
         ' The cutter size is the gear lead times the scale times a factor chosen by tooth count.
-        ' For example, a lead of 10, a scale of 25.4 and 40 teeth give 10 * 25.4 * 1.5 = 381.
+        ' For example, a lead of 10, a scale of 0.0254 and 40 teeth give 10 * 0.0254 * 1.5 = 0.381.
         With objC
             Select Case .intNumberOfTeeth
                 Case Is < 15
-                    dblGearOD = .dblGearLead * dblScale * 1.25
+                    dblWheelLead = .dblGearLead * dblScale * 1.25
                 Case Is < 20
-                    dblGearOD = .dblGearLead * dblScale * 1.35
+                    dblWheelLead = .dblGearLead * dblScale * 1.35
                 Case Is < 30
-                    dblGearOD = .dblGearLead * dblScale * 1.35
+                    dblWheelLead = .dblGearLead * dblScale * 1.35
                 Case Is < 37
-                    dblGearOD = .dblGearLead * dblScale * 1.35
+                    dblWheelLead = .dblGearLead * dblScale * 1.35
                 Case Is < 45
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 50
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 60
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 70
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 80
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 90
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 120
-                    dblGearOD = .dblGearLead * dblScale * 1.5
+                    dblWheelLead = .dblGearLead * dblScale * 1.5
                 Case Is < 180
-                    dblGearOD = .dblGearLead * dblScale * 2
+                    dblWheelLead = .dblGearLead * dblScale * 2
                 Case Else
-                    dblGearOD = .dblGearLead * dblScale * 2
+                    dblWheelLead = .dblGearLead * dblScale * 2
             End Select
 
-            ' Below 18° pressure angle the size is doubled, so the 381 above becomes 762.
+            ' Below 18° pressure angle the size is doubled, so the 0.381 above becomes 0.762.
             If .dblPressureAngle < 18 Then
-                dblGearOD = dblGearOD * 2
+                dblWheelLead = dblWheelLead * 2
             End If
 
             ' Stays at 15 if the option matches none of the listed levels.
@@ -197,7 +197,7 @@ Partial Module CadRoutines
                     intInvolutePrecision = 10
             End Select
 
-            Call CavityCutTheWheelRev1(Default1.objCadAssy, .dblCenterDistance * dblScale, .dblPitchDiameter * dblScale, intInvolutePrecision, dblGearOD, strName, "Cutter", .intNumberOfTeeth, .intThreads, .dblAdvancedTweek, .Direction_Gear)
+            Call CavityCutTheWheelRev1(Default1.objCadAssy, .dblCenterDistance * dblScale, .dblPitchDiameter * dblScale, intInvolutePrecision, dblWheelLead, strName, "Cutter", .intNumberOfTeeth, .intThreads, .dblAdvancedTweek, .Direction_Gear)
 
             Call CloseCadDoc(objCAD, "InterimAssy.asm")
             Call CloseCadDoc(objCAD, "Cutter" & Default1.strPartExtension)
@@ -279,7 +279,7 @@ Partial Module CadRoutines
 
         If objPartCI.Sweep.Name <> "" Then
             Dim objSketchCI As New SketchCI
-            Dim objProfile(objPartCI.Sweep.intSketches - 1) As Object
+            Dim objStartPoints(objPartCI.Sweep.intSketches - 1) As Object
             Dim colProfiles As New Collection
             Dim Q As Short
 
@@ -293,13 +293,13 @@ Partial Module CadRoutines
                 Dim dblXS As Double, dblYs As Double
                 Dim Profile2 As SolidEdgePart.Profile = DrawSketch(objCadPart, objSketchCI.Entities, -99, objPlane, Nothing, objSketchCI.SketchName, Nothing, mUnits, 0, False)
                 ' COM collections are 1-based. Each profile's first line start point is stored at
-                ' the same index as the profile in colProfiles, so both lists must stay in step.
+                ' the same position as the profile in colProfiles (slot Q for item Q + 1), so both lists must stay in step.
                 Profile2.Lines2d.Item(1).GetStartPoint(dblXS, dblYs) 'start point
-                objProfile(Q) = New Double() {dblXS, dblYs}
+                objStartPoints(Q) = New Double() {dblXS, dblYs}
                 colProfiles.Add(Profile2)
             Next
 
-            Dim objLoft2 = InsertLoftSE(objCadPart, colProfiles, objProfile, objPartCI.Sweep.Name, True)
+            Dim objLoft2 = InsertLoftSE(objCadPart, colProfiles, objStartPoints, objPartCI.Sweep.Name, True)
 
             colObjectsToPattern.Clear()
             colObjectsToPattern.Add(objLoft2)
@@ -420,7 +420,7 @@ Partial Module CadRoutines
         Dim dblYC As Double
         Dim sngRightEdge As Single
         Dim sngStep As Single
-        Dim i1 As Single
+        Dim sngAngle As Single
 
         strFilePath = ""
         DefaultGTX.objGearTeq.SaveFileDialog1.FileName = strFilePath
@@ -454,7 +454,7 @@ Partial Module CadRoutines
             ' the step is infinite and no tooth is written.
             sngRightEdge = 360.0001 - (360 / intNumberOfTeeth)
             sngStep = 360 / intNumberOfTeeth
-            For i1 = 0 To sngRightEdge Step sngStep
+            For sngAngle = 0 To sngRightEdge Step sngStep
                 For Each myEntity In myEntities
                     If TypeOf (myEntity) Is LineCI Then
                         With DirectCast(myEntity, LineCI)
@@ -464,8 +464,8 @@ Partial Module CadRoutines
                             dblYE = .Ye
                             ' Every point is turned about the origin by the loop angle, so the
                             ' sketch must be centred on the gear axis.
-                            RotatePointDBL(dblXS, dblYs, 0, 0, i1)
-                            RotatePointDBL(dblXE, dblYE, 0, 0, i1)
+                            RotatePointDBL(dblXS, dblYs, 0, 0, sngAngle)
+                            RotatePointDBL(dblXE, dblYE, 0, 0, sngAngle)
                             ' Lines are rounded to 6 decimals; arc values below are written
                             ' unrounded.
                             DrawDxfLine(Math.Round(dblXS, 6), Math.Round(dblYs, 6), Math.Round(dblXE, 6), Math.Round(dblYE, 6), "Tooth", mySW)
@@ -478,9 +478,9 @@ Partial Module CadRoutines
                             dblYE = .Ye
                             dblXC = .Xc
                             dblYC = .Yc
-                            RotatePointDBL(dblXS, dblYs, 0, 0, i1)
-                            RotatePointDBL(dblXE, dblYE, 0, 0, i1)
-                            RotatePointDBL(dblXC, dblYC, 0, 0, i1)
+                            RotatePointDBL(dblXS, dblYs, 0, 0, sngAngle)
+                            RotatePointDBL(dblXE, dblYE, 0, 0, sngAngle)
+                            RotatePointDBL(dblXC, dblYC, 0, 0, sngAngle)
                             ' DXF arcs run counterclockwise from the start angle to the end angle,
                             ' so for the other direction the end points are swapped.
                             If .Direction = 1 Then
@@ -631,11 +631,11 @@ Partial Module CadRoutines
     ''' the end angle. DXF reads codes 50/51 as degrees, so CalculateLineAngle must return degrees.
     ''' </summary>
     Public Sub DrawDxfArc(ByVal Xc As Double, ByVal Yc As Double, ByVal Xs As Double, ByVal Ys As Double, ByVal Xe As Double, ByVal Ye As Double, ByVal Layer As String, ByVal mySW As TextWriter)
-        Dim sngRadius As Double
-        Dim sngStartAngle As Double
-        Dim sngEndAngle As Double
+        Dim dblRadius As Double
+        Dim dblStartAngle As Double
+        Dim dblEndAngle As Double
 
-        sngRadius = Math.Sqrt((Xc - Xs) ^ 2 + (Yc - Ys) ^ 2)
+        dblRadius = Math.Sqrt((Xc - Xs) ^ 2 + (Yc - Ys) ^ 2)
 
         mySW.WriteLine(" 0")
         mySW.WriteLine("ARC")
@@ -647,16 +647,16 @@ Partial Module CadRoutines
         mySW.WriteLine(" " & Replace(Str(Yc), ",", "."))
 
         mySW.WriteLine("40")
-        mySW.WriteLine(" " & Replace(Str(sngRadius), ",", "."))
+        mySW.WriteLine(" " & Replace(Str(dblRadius), ",", "."))
         ' The subclass marker 100/AcDbArc must come before the angle codes 50/51.
         mySW.WriteLine("100")
         mySW.WriteLine("AcDbArc")
         mySW.WriteLine("50")
-        sngStartAngle = CalculateLineAngle(Xc, Yc, Xs, Ys)
-        mySW.WriteLine(" " & Replace(Str(sngStartAngle), ",", "."))
+        dblStartAngle = CalculateLineAngle(Xc, Yc, Xs, Ys)
+        mySW.WriteLine(" " & Replace(Str(dblStartAngle), ",", "."))
         mySW.WriteLine("51")
-        sngEndAngle = CalculateLineAngle(Xc, Yc, Xe, Ye)
-        mySW.WriteLine(" " & Replace(Str(sngEndAngle), ",", "."))
+        dblEndAngle = CalculateLineAngle(Xc, Yc, Xe, Ye)
+        mySW.WriteLine(" " & Replace(Str(dblEndAngle), ",", "."))
 
     End Sub
 

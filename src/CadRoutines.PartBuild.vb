@@ -19,8 +19,8 @@ Partial Module CadRoutines
         Dim PartType As IPartType
 
         Dim AID As Object
-        Dim Initial As Double
-        Dim MD As Double
+        Dim dblXs As Double
+        Dim dblYs As Double
 
         Dim objSketch As Object
         Dim objRefAxis As Object
@@ -29,18 +29,16 @@ Partial Module CadRoutines
 
         Dim dblLoftBoss As Double
 
-        ' Select Case takes the first matching case, so the numeric cases 0 to 3 are tested before
-        ' the PartType members. A PartType value equal to 0 to 3 never reaches its own branch.
         Select Case intWorm
             Case 0
                 sk = S.PartCAD(myAP, False)
                 strGeneric = ""
-            Case 1
+            Case enumPartNumber.GEARNUMBER
                 sk = S.PartCADGear(myAP)
                 strGeneric = "Gear"
             ' strGeneric is left empty here, so the hob gets no generic name in its custom
             ' properties.
-            Case 3
+            Case enumPartNumber.Cutter
                 sk = S.PartCADhobb
             Case 2
                 sk = S.PartCADworm
@@ -134,7 +132,7 @@ Partial Module CadRoutines
             Else 'left hand cut
                 objRefPlane = CreatePlaneAtAngle(partModel, Nothing, PartFeaturesALL.PlanesCI.Origin, oHelixTooth.dblHelixAngle, HelixDirection.Left_Hand)
             End If
-            Dim oProfSet As Object = DrawSketch(partModel, oHelixTooth.SketchCI.Entities, 0, objRefPlane, Nothing, oHelixTooth.SketchName, Nothing, dblSFactor, 0, False)
+            Dim oProfSet As Object = DrawSketch(partModel, oHelixTooth.SketchCI.Entities, PartFeaturesALL.PlanesCI.Origin, objRefPlane, Nothing, oHelixTooth.SketchName, Nothing, dblSFactor, 0, False)
             DeactivateSketch(partModel)
             ' The same depth is given for both sides of the helical rack cut.
             objExtrude = ExtrudeSketchCI(partModel, oProfSet, oHelixTooth.IsCut, False, oHelixTooth.dblHelixDepth, oHelixTooth.dblHelixDepth, dblSFactor, oHelixTooth.CutName, 2)
@@ -172,7 +170,7 @@ Partial Module CadRoutines
             oLine.Ye = oHelixTooth.dblPlaneOffset * +2
 
             'Tell the program that we want to cut
-            If DirectCast(S, Spur).External_Internal_Rack = 0 Then
+            If DirectCast(S, Spur).External_Internal_Rack = Spur.ExternalInternalRack.External Then
                 objSketch = DrawSketch(partModel, oHelixTooth.SketchCI.Entities, oHelixTooth.SketchCI.Plane, objToothPlane, Nothing, oHelixTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
             Else
                 objSketch = DrawSketch(partModel, oHelixTooth.SketchCI.Entities, oHelixTooth.SketchCI.Plane, objToothPlane, Nothing, oHelixTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, True)
@@ -195,7 +193,7 @@ Partial Module CadRoutines
             Dim colProf2 As New Collection
 
             ' A worm gear cut by the Cavity method gets no loft tooth.
-            If intWorm = 1 And sk.WormWheelCutMethod = PartFeaturesALL.WormWheelCutType.Cavity Then bolOKLoft = False
+            If intWorm = enumPartNumber.GEARNUMBER And sk.WormWheelCutMethod = PartFeaturesALL.WormWheelCutType.Cavity Then bolOKLoft = False
 
             If bolOKLoft = True Then
                 Dim profLoftArray() As Object = Nothing
@@ -217,20 +215,20 @@ Partial Module CadRoutines
                             objAX = CreateCadAxisAtWorm(partModel, sk.SketchLoftTooth.dblWormAxisDist, dblSFactor)
                         End If
 
-                        Dim PlanetWheelObject As Object = CreatePlaneAtAngle(partModel, objAX, PartFeaturesALL.PlanesCI.Top, sk.SketchLoftTooth.Sketch(j).dblPlaneAngle, HelixDirection.Right_Hand)
-                        Dim profL As SolidEdgePart.Profile = DrawSketch(partModel, sk.SketchLoftTooth.Sketch(j).Entities, PartFeaturesALL.PlanesCI.Origin, PlanetWheelObject, objAxis, sk.SketchLoftTooth.Sketch(j).SketchName, Nothing, dblSFactor, 0, False)
+                        Dim objWormAxisPlane As Object = CreatePlaneAtAngle(partModel, objAX, PartFeaturesALL.PlanesCI.Top, sk.SketchLoftTooth.Sketch(j).dblPlaneAngle, HelixDirection.Right_Hand)
+                        Dim profL As SolidEdgePart.Profile = DrawSketch(partModel, sk.SketchLoftTooth.Sketch(j).Entities, PartFeaturesALL.PlanesCI.Origin, objWormAxisPlane, objAxis, sk.SketchLoftTooth.Sketch(j).SketchName, Nothing, dblSFactor, 0, False)
 
                         Dim arrloftOffset(1) As Double
-                        ' Initial and MD are declared for the whole function. A profile with
+                        ' dblXs and dblYs are declared for the whole function. A profile with
                         ' neither lines nor arcs therefore reuses the previous sketch's point, or
                         ' (0, 0) for the first one.
                         If profL.Lines2d.Count > 0 Then
-                            profL.Lines2d.Item(1).GetStartPoint(Initial, MD)
+                            profL.Lines2d.Item(1).GetStartPoint(dblXs, dblYs)
                         ElseIf profL.Arcs2d.Count > 0 Then
-                            profL.Arcs2d.Item(1).GetStartPoint(Initial, MD)
+                            profL.Arcs2d.Item(1).GetStartPoint(dblXs, dblYs)
                         End If
-                        arrloftOffset(0) = Initial
-                        arrloftOffset(1) = MD
+                        arrloftOffset(0) = dblXs
+                        arrloftOffset(1) = dblYs
                         profLoftArray(j) = arrloftOffset
 
                         colProf2.Add(profL)
@@ -247,18 +245,18 @@ Partial Module CadRoutines
 
                             Dim arrloftOffset(1) As Double
                             If profL.Lines2d.Count > 0 Then
-                                profL.Lines2d.Item(1).GetStartPoint(Initial, MD)
+                                profL.Lines2d.Item(1).GetStartPoint(dblXs, dblYs)
                             ElseIf profL.Arcs2d.Count > 0 Then
-                                profL.Arcs2d.Item(1).GetStartPoint(Initial, MD)
+                                profL.Arcs2d.Item(1).GetStartPoint(dblXs, dblYs)
                             End If
-                            arrloftOffset(0) = Initial
-                            arrloftOffset(1) = MD
+                            arrloftOffset(0) = dblXs
+                            arrloftOffset(1) = dblYs
                             profLoftArray(j) = arrloftOffset
 
                             colProf2.Add(profL)
                         Else
 
-                            Dim strFieldPlane As String = strPlane(partModel, sk.SketchLoftTooth.Offsetplane.GetHashCode)
+                            Dim strFieldPlane As String = strPlane(partModel, sk.SketchLoftTooth.Offsetplane)
                             Dim FieldPlane As Object = GetPlaneObjectByName(partModel, strFieldPlane)
 
                             ' Planes are named by sketch index, e.g. ToothPlane0 and ToothPlane3,
@@ -269,12 +267,12 @@ Partial Module CadRoutines
 
                             Dim arrloftOffset(1) As Double
                             If profL.Lines2d.Count > 0 Then
-                                profL.Lines2d.Item(1).GetStartPoint(Initial, MD)
+                                profL.Lines2d.Item(1).GetStartPoint(dblXs, dblYs)
                             ElseIf profL.Arcs2d.Count > 0 Then
-                                profL.Arcs2d.Item(1).GetStartPoint(Initial, MD)
+                                profL.Arcs2d.Item(1).GetStartPoint(dblXs, dblYs)
                             End If
-                            arrloftOffset(0) = Initial
-                            arrloftOffset(1) = MD
+                            arrloftOffset(0) = dblXs
+                            arrloftOffset(1) = dblYs
                             profLoftArray(j) = arrloftOffset
 
                             colProf2.Add(profL)
@@ -289,11 +287,11 @@ Partial Module CadRoutines
 
                 ' colProf2 is filled in the same j order as profLoftArray, so profile n and its
                 ' start point stay paired when the loft is built.
-                Dim objtop = InsertLoftSE(partModel, colProf2, profLoftArray, sk.SketchLoftTooth.Name, sk.SketchLoftTooth.IsCut)
+                Dim objLoft = InsertLoftSE(partModel, colProf2, profLoftArray, sk.SketchLoftTooth.Name, sk.SketchLoftTooth.IsCut)
 
                 'Tell the program that I want to add a cut
                 colProf.Clear()
-                colProf.Add(objtop)
+                colProf.Add(objLoft)
             End If
         End If
 
@@ -472,7 +470,7 @@ Partial Module CadRoutines
                     If sk1.SketchExtrudeTooth.Offset = 0 Then
                         objSketch = DrawSketch(partModel, sk1.SketchExtrudeTooth.SketchCI.Entities, sk1.SketchExtrudeTooth.SketchCI.Plane, Nothing, objAxis, sk1.SketchExtrudeTooth.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
                     Else
-                        Dim strFieldPlane As String = strPlane(partModel, sk1.SketchExtrudeTooth.SketchCI.Plane.GetHashCode)
+                        Dim strFieldPlane As String = strPlane(partModel, sk1.SketchExtrudeTooth.SketchCI.Plane)
                         Dim FieldPlane As Object = GetPlaneObjectByName(partModel, strFieldPlane)
 
                         ' The offset plane is named after the joined part. Its direction flag is
@@ -506,7 +504,7 @@ Partial Module CadRoutines
                 End If
                 'create an aux sketch
                 If sk1.AuxiliarySketch.SketchCI.Entities IsNot Nothing Then
-                    objSketch = DrawSketch(partModel, sk1.AuxiliarySketch.SketchCI.Entities, 0, holdPlane, Nothing, sk1.AuxiliarySketch.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
+                    objSketch = DrawSketch(partModel, sk1.AuxiliarySketch.SketchCI.Entities, PartFeaturesALL.PlanesCI.Origin, holdPlane, Nothing, sk1.AuxiliarySketch.SketchCI.SketchName, Nothing, dblSFactor, 0, False)
                     DeactivateSketch(partModel)
                 End If
 

@@ -28,8 +28,8 @@ Partial Module CadRoutines
         ' moves on to the next older release.
         Try
             ' A new release needs its own block above this one so that the newest-first order is
-            ' kept. The key number maps to the label by dropping the leading 1, so "Version 114"
-            ' becomes "ST14".
+            ' kept. The label is ST followed by the key number less 100, so "Version 114" becomes
+            ' "ST14" and "Version 109" "ST9".
             Dim regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Unigraphics Solutions\Solid Edge\Version 114", RegistryKeyPermissionCheck.Default, System.Security.AccessControl.RegistryRights.ExecuteKey)
             If Not regKey Is Nothing Then
                 Return "ST14"
