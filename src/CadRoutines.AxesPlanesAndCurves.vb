@@ -10,7 +10,7 @@ Partial Module CadRoutines
 #Region "Solid Edge Functions"
     Public Function CreateCadAxisAtWorm(ByVal objCadPart As Object, ByVal myCenterDist As Double, Scale As Double) As Object
         Dim objProfile As SolidEdgePart.Profile
-        Dim objLine As Object 'Solidedgeframework.SketchLine
+        Dim objLine As Object 'SolidEdgeFrameworkSupport.Line2d
         Dim objAxis As Object
 
         objProfile = objCadPart.ProfileSets.Add.Profiles.Add _
@@ -25,7 +25,7 @@ Partial Module CadRoutines
 
     Public Function CreateCadAxisAt00(ByVal objCadPart As Object, mPlane As PartFeaturesALL.PlanesCI) As Object
         Dim objProfile As SolidEdgePart.Profile
-        Dim objLine As Object        'Solidedgeframework.SketchLine
+        Dim objLine As Object        'SolidEdgeFrameworkSupport.Line2d
         Dim objAxis As Object
 
         ' Front and Top both use a vertical line through the origin, on planes 1 and 3. Any plane
@@ -59,23 +59,23 @@ Partial Module CadRoutines
 
         If Not objAxis Is Nothing Then
             If dblAngle < 0 Then    'Negative angles measured in the opposite direction
-                ' 0.017453292519943295 is pi/180, so degrees become radians. A negative angle is
+                ' Degrees become radians. A negative angle is
                 ' flipped to its magnitude and placed on the igRight side, so -30 gives 0.5236 rad
                 ' on igRight.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs((dblAngle * 0.017453292519943295)), SolidEdgePart.ReferenceElementConstants.igRight, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igRight, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
             Else
                 ' Zero and positive angles are placed on the igLeft side of plane 3, rotated about
                 ' objAxis.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs((dblAngle * 0.017453292519943295)), SolidEdgePart.ReferenceElementConstants.igLeft, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igLeft, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
             End If
         Else
             If DirSE = HelixDirection.igRight Then
                 ' With no axis, the plane turns about plane 3 starting from plane 1. The angle is
                 ' taken from 90 degrees, so an input of 20 gives 70 degrees (1.2217 rad). The
                 ' helix direction picks the side.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * 0.017453292519943295, SolidEdgePart.ReferenceElementConstants.igLeft, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igLeft, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
             Else
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * 0.017453292519943295, SolidEdgePart.ReferenceElementConstants.igRight, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igRight, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
             End If
         End If
 
@@ -116,11 +116,11 @@ Partial Module CadRoutines
         Dim intInnerLoop As Short
         Dim intCurveLoop As Integer
 
-        Dim objPoints(7) As SolidEdgeConstants.KeyPointType
-        Dim objfullPoints(7) As System.Array
+        Dim objKeyPoints(7) As SolidEdgeConstants.KeyPointType
+        Dim objPointTypes(7) As System.Array
         Dim objParent(7) As Object
         Dim RetArray(7) As Object
-        Dim strPointCoords(23) As Double
+        Dim dblPointCoords(23) As Double
         Dim CadKeyPointCurve As SolidEdgePart.KeyPointCurve
         Dim dblSweepPoints(,) As Double
 
@@ -148,11 +148,11 @@ Partial Module CadRoutines
 
 
                 If intInnerLoop = 0 Then 'First point
-                    objPoints(intInnerLoop) = CType(1, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = CType(1, SolidEdgeConstants.KeyPointType)
                 ElseIf intInnerLoop = 7 Then 'Last point
-                    objPoints(intInnerLoop) = CType(2, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = CType(2, SolidEdgeConstants.KeyPointType)
                 Else 'All the rest of the points
-                    objPoints(intInnerLoop) = CType(32, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = CType(32, SolidEdgeConstants.KeyPointType)
                 End If
 
                 'Get the point coordinates we want to use for the points
@@ -164,15 +164,15 @@ Partial Module CadRoutines
                 ' Each point takes three slots in a row, a sweep point (x, y, z) going in as (x, z,
                 ' -y), as CreatePlaneBy3Points places its points: (1, 2, 3) with Scale 0.001 gives
                 ' (0.001, 0.003, -0.002).
-                strPointCoords((intInnerLoop * 3) + 0) = r * Scale
-                strPointCoords((intInnerLoop * 3) + 1) = k * Scale
-                strPointCoords((intInnerLoop * 3) + 2) = z * Scale
+                dblPointCoords((intInnerLoop * 3) + 0) = r * Scale
+                dblPointCoords((intInnerLoop * 3) + 1) = k * Scale
+                dblPointCoords((intInnerLoop * 3) + 2) = z * Scale
             Next
 
             Try
                 ' The count 8 must match the eight point types and the 24 coordinates. If any of
                 ' the three curves fails, the whole call returns Nothing after the message.
-                CadKeyPointCurve = objKeyPointCurves.AddEx(8, objfullPoints, objParent, objPoints, strPointCoords, CType(1, SolidEdgePart.KeypointEndConditionConstants), CType(1, SolidEdgePart.KeypointEndConditionConstants))
+                CadKeyPointCurve = objKeyPointCurves.AddEx(8, objPointTypes, objParent, objKeyPoints, dblPointCoords, CType(1, SolidEdgePart.KeypointEndConditionConstants), CType(1, SolidEdgePart.KeypointEndConditionConstants))
             Catch objEx As Exception
                 MessageBox.Show("Solid Edge Is Not able to create the curve required for completing the bevel gear tooth.", "GearTraxSE", MessageBoxButtons.OK)
                 Return Nothing
@@ -198,9 +198,9 @@ Partial Module CadRoutines
         Dim CoordSys1 As SolidEdgePart.CoordinateSystem
         Dim CoordSys2 As SolidEdgePart.CoordinateSystem
 
-        Dim dblX(3) As Double
-        Dim dblY(3) As Double
-        Dim dblZ(3) As Double
+        Dim dblPoint1(3) As Double
+        Dim dblPoint2(3) As Double
+        Dim dblPoint3(3) As Double
 
         Dim objNewRefPoints(2) As SolidEdgeGeometry.Edge
         Dim objNewPoints(2) As SolidEdgeGeometry.Vertex
@@ -219,23 +219,23 @@ Partial Module CadRoutines
         ' Each row of dblPlanePoints is one point. Column 2 becomes the second coordinate and
         ' column 1, negated, becomes the third. So (1, 2, 3) with Scale 0.001 gives (0.001, 0.003,
         ' -0.002).
-        dblX(0) = dblPlanePoints(0, 0) * Scale
-        dblX(2) = -dblPlanePoints(0, 1) * Scale
-        dblX(1) = dblPlanePoints(0, 2) * Scale
+        dblPoint1(0) = dblPlanePoints(0, 0) * Scale
+        dblPoint1(2) = -dblPlanePoints(0, 1) * Scale
+        dblPoint1(1) = dblPlanePoints(0, 2) * Scale
 
-        dblY(0) = dblPlanePoints(1, 0) * Scale
-        dblY(2) = -dblPlanePoints(1, 1) * Scale
-        dblY(1) = dblPlanePoints(1, 2) * Scale
+        dblPoint2(0) = dblPlanePoints(1, 0) * Scale
+        dblPoint2(2) = -dblPlanePoints(1, 1) * Scale
+        dblPoint2(1) = dblPlanePoints(1, 2) * Scale
 
-        dblZ(0) = dblPlanePoints(2, 0) * Scale
-        dblZ(2) = -dblPlanePoints(2, 1) * Scale
-        dblZ(1) = dblPlanePoints(2, 2) * Scale
+        dblPoint3(0) = dblPlanePoints(2, 0) * Scale
+        dblPoint3(2) = -dblPlanePoints(2, 1) * Scale
+        dblPoint3(1) = dblPlanePoints(2, 2) * Scale
 
         ' Each coordinate system has its origin at one point and no rotation. Its axis then stands
         ' in for that point in AddBy3Points.
-        CoordSys = MyNewAD.CoordinateSystems.Add(dblX(0), dblX(1), dblX(2), 0, 0, 0)
-        CoordSys1 = MyNewAD.CoordinateSystems.Add(dblY(0), dblY(1), dblY(2), 0, 0, 0)
-        CoordSys2 = MyNewAD.CoordinateSystems.Add(dblZ(0), dblZ(1), dblZ(2), 0, 0, 0)
+        CoordSys = MyNewAD.CoordinateSystems.Add(dblPoint1(0), dblPoint1(1), dblPoint1(2), 0, 0, 0)
+        CoordSys1 = MyNewAD.CoordinateSystems.Add(dblPoint2(0), dblPoint2(1), dblPoint2(2), 0, 0, 0)
+        CoordSys2 = MyNewAD.CoordinateSystems.Add(dblPoint3(0), dblPoint3(1), dblPoint3(2), 0, 0, 0)
 
         'Make the coordinates systems invisible to the user
         CoordSys.Visible = False
@@ -322,7 +322,7 @@ Partial Module CadRoutines
         ' in its active document.
         objCAD = GetCAD()
 
-        myActiveSketch = CType(CType(objCAD.ActiveDocument, SolidEdgeFramework.SolidEdgeDocument).ActiveSketch, SolidEdgePart.Profile)  'SolidEdgeFramework Profile
+        myActiveSketch = CType(CType(objCAD.ActiveDocument, SolidEdgeFramework.SolidEdgeDocument).ActiveSketch, SolidEdgePart.Profile)
 
         GetOpenSketch = myActiveSketch
     End Function

@@ -14,8 +14,8 @@ Partial Module CadRoutines
     ''' The objCAD parameter hides the module-level objCAD field.
     ''' </summary>
     Public Function StartNewAssembly(ByVal objCAD As Object, ByVal myUnits As String) As Object
-        ' Both option fields must be set. Only Template_File_for_Assembly is checked for existence
-        ' and used to create the document.
+        ' strTemplateFileAssembly and Template_File_for_Assembly are one option; the template it
+        ' names must also exist.
         If objOptions.strTemplateFileAssembly = "" Then
             Dim msg As String = "Template for the assembly is empty. Specify a template in the GearTrax Options tab."
             System.Windows.Forms.MessageBox.Show(msg, "GearTraxSE", MessageBoxButtons.OK)
@@ -64,8 +64,8 @@ Partial Module CadRoutines
         If objOptions.strTemplateFilePart = "" Then objOptions.strTemplateFilePart = _
                     "C:\Program Files\Solid Edge ST4\Template\iso part.par"
 
-        ' The check reads Template_File_for_Component, but the document is created from
-        ' strTemplateFilePart.
+        ' Template_File_for_Component reads the same option as strTemplateFilePart, so after the
+        ' default above it is not empty.
         If objOptions.Template_File_for_Component <> "" Then
 
             Try
@@ -169,8 +169,7 @@ Partial Module CadRoutines
         For i As Short = 0 To objCol.Count - 1
             ' The Collection is 1-based, so array slot i holds item i + 1 and the profiles keep
             ' their order in the loft.
-            Dim objSketch As SolidEdgePart.Profile = CType(objCol(i + 1), SolidEdgePart.Profile)
-            objArrayProfiles(i) = objSketch
+            objArrayProfiles(i) = CType(objCol(i + 1), SolidEdgePart.Profile)
         Next
         Try
             ' The profile count, the profile array and the VP array must all have the same length.
@@ -436,7 +435,7 @@ Partial Module CadRoutines
     Public Function GetOrigin(objPart As Object) As Object
 
         ' Always returns Nothing.
-        Return (CType(Nothing, Object))
+        Return Nothing
 
     End Function
     Private Sub ChangePartColor(ByVal objPart As Object, ByVal mColor As Color)

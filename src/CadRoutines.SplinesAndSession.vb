@@ -61,7 +61,7 @@ Partial Module CadRoutines
         Dim cutout0 As PAR.SweptCutout = Nothing
 
         ' Uses the part's first model, so a part with no model fails here.
-        Dim part As PAR.Model = objCadPart.Models.Item(1)
+        Dim objModel As PAR.Model = objCadPart.Models.Item(1)
 
 
         Dim objProfiles(0) As PAR.Profile
@@ -84,13 +84,13 @@ Partial Module CadRoutines
             ' The three guide curves are the paths, each starting at keypoint 0, and the closed
             ' quadrilateral is the single section. The count 3 matches the three entries in each
             ' path array.
-            cutout0 = part.SweptCutouts.Add(3, vntControlSection, vntKeypointPropType, 1, objProfiles, vntProfilePropType, vntKeyPoints, 0, SolidEdgePart.FeaturePropertyConstants.igCutoutThroughAll, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, objSketchPlane, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, Nothing)
+            cutout0 = objModel.SweptCutouts.Add(3, vntControlSection, vntKeypointPropType, 1, objProfiles, vntProfilePropType, vntKeyPoints, 0, SolidEdgePart.FeaturePropertyConstants.igCutoutThroughAll, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, objSketchPlane, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, Nothing)
         Catch ex As Exception
 
             ' If the sweep fails, the user cuts it by hand, and the first swept cutout in the
             ' model is then taken as the result.
             MessageBox.Show("Please cut the sweep manually and then click OK. If needed, GearTrax will create a pattern of the tooth cut.", "MANUAL INTERVENTION REQUIRED!", MessageBoxButtons.OK)
-            Dim partCutouts As PAR.SweptCutouts = part.SweptCutouts
+            Dim partCutouts As PAR.SweptCutouts = objModel.SweptCutouts
 
             Try
                 cutout0 = partCutouts.Item(1)
@@ -151,25 +151,25 @@ Partial Module CadRoutines
         Dim vntPoint(2) As Object
 
 
-        Dim objProtrusion As GEOM.Edges
-        objProtrusion = Nothing
+        Dim objEdges As GEOM.Edges
+        objEdges = Nothing
         ' Needs the first model to have a revolved protrusion with at least three edges. The curve
         ' starts on edge 1 and ends on edge 3, and middle points are free.
-        objProtrusion = objDoc.Models.Item(1).RevolvedProtrusions.Item(1).Edges(SolidEdgeGeometry.FeatureTopologyQueryTypeConstants.igQueryAll)
+        objEdges = objDoc.Models.Item(1).RevolvedProtrusions.Item(1).Edges(SolidEdgeGeometry.FeatureTopologyQueryTypeConstants.igQueryAll)
 
         Dim Edge3 As GEOM.Edge
-        Edge3 = objProtrusion.Item(3)
+        Edge3 = objEdges.Item(3)
         objConstructions = objDoc.Constructions
         ' With a single point there is no end keypoint, so the curve is not tied to edge 3.
         For ndx = 0 To size - 1
             If ndx = 0 Then
                 objKeyPoints(ndx) = CONSTANTS.KeyPointType.igStart
                 vntPointType(ndx) = PointTypeConstants.igPointOnPath
-                vntPath(ndx) = objProtrusion.Item(1)
+                vntPath(ndx) = objEdges.Item(1)
             ElseIf ndx = size - 1 Then
                 objKeyPoints(ndx) = KeyPointType.igEnd
                 vntPointType(ndx) = PointTypeConstants.igPointOnPath
-                vntPath(ndx) = objProtrusion.Item(3)
+                vntPath(ndx) = objEdges.Item(3)
             Else
                 objKeyPoints(ndx) = CONSTANTS.KeyPointType.igMiddle
                 vntPointType(ndx) = PointTypeConstants.igPointOnPath
@@ -230,8 +230,7 @@ Partial Module CadRoutines
 
             ' Order 4 spline through the kept points. The point count is half the array length
             ' because values come in x, y pairs.
-            Dim Spline2 As SolidEdgeFrameworkSupport.BSplineCurve2d = objSketch.BSplineCurves2d.AddByPoints(4, CInt(Points2.Length / 2), Points2)
-            Return Spline2
+            Return objSketch.BSplineCurves2d.AddByPoints(4, CInt(Points2.Length / 2), Points2)
 
         End If
 
@@ -241,13 +240,13 @@ Partial Module CadRoutines
         Dim XLast As Double
         Dim YLast As Double
         CNTP = 0
-        Dim XHalf As Double
+        Dim YMid As Double
         Dim YHalf As Double
         Dim zHalf As Double
 
         Dim End1X As Double
         Dim End1Y As Double
-        Dim muchSmaller As Boolean = False
+        Dim blnRepeatedPoint As Boolean = False
         Dim Size As Short = CInt(((myArray.Length / 3)) - 1)
         ReDim Points(CInt(((myArray.Length / 3) * 2) - 1))
         Dim X3 As Double
@@ -266,7 +265,7 @@ Partial Module CadRoutines
                 ' is dropped and the array shrinks by one pair. Five points with one repeat leave
                 ' 8 values, not 10.
                 If Math.Round(X3, 4) = Math.Round(myArray(ndx * 3 + 0), 4) AndAlso Math.Round(y3, 4) = Math.Round(myArray(ndx * 3 + 1), 4) AndAlso Math.Round(z3, 4) = Math.Round(myArray(ndx * 3 + 2), 4) Then
-                    muchSmaller = True
+                    blnRepeatedPoint = True
                     ReDim Preserve Points(Points.Length - 3)
                 End If
             Else
@@ -274,7 +273,7 @@ Partial Module CadRoutines
                 End1Y = Y2
             End If
 
-            If muchSmaller = False Then
+            If blnRepeatedPoint = False Then
                 X3 = myArray(ndx * 3 + 0)
                 y3 = myArray(ndx * 3 + 1)
                 z3 = myArray(ndx * 3 + 2)
@@ -284,12 +283,12 @@ Partial Module CadRoutines
                 CNTP += 2
 
             End If
-            muchSmaller = False
+            blnRepeatedPoint = False
 
-            ' XHalf takes the sketch Y of the point at the middle index. Below, it decides on
+            ' YMid holds the sketch Y of the point at the middle index. Below, it decides on
             ' which side of the chord the closing apex lies.
             If ndx = Int(Size / 2) Then
-                XHalf = Y2
+                YMid = Y2
             End If
             If ndx = 0 Then
                 Xbegin = X2
@@ -314,16 +313,16 @@ Partial Module CadRoutines
             ' The closing apex sits off the midpoint of the first-to-last chord, a quarter turn
             ' from the chord angle, at a tenth of the chord length. Angles above 1.58, just over
             ' π/2, are pinned to -π/2 instead of being turned.
-            Dim criticalAngle As Double = GetLineAngle(Xbegin, Ybegin, XLast, YLast) * (Math.PI / 180)
+            Dim criticalAngle As Double = GetLineAngle(Xbegin, Ybegin, XLast, YLast) * Deg2Rad
             Dim myLength As Double = CalculateLineLength(Xbegin, Ybegin, XLast, YLast) / 10
-            If Ybegin < XHalf Then
+            If Ybegin < YMid Then
                 If criticalAngle > 1.58 Then
-                    criticalAngle = -1.5707963267948966
+                    criticalAngle = -PiOver2
                 Else
-                    criticalAngle = criticalAngle - 1.5707963267948966
+                    criticalAngle = criticalAngle - PiOver2
                 End If
             Else
-                criticalAngle = criticalAngle + 1.5707963267948966
+                criticalAngle = criticalAngle + PiOver2
             End If
             Dim cX3, cy3 As Double
             cX3 = (XLast + Xbegin) / 2
