@@ -79,14 +79,12 @@ Partial Module CadRoutines
             Dim objSheet As Sheet = objDraft.ActiveSheet
 
             ' Select Case takes the first matching Case, so Figure_1, Figure_2 and Figure_30 are
-            ' handled above. Other modes below 9 fall to Case < 9, modes 9 to 12 fall to Case <
-            ' 13, and any other mode inserts nothing.
+            ' handled by their own Case. Other modes below 9 fall to Case < 9, modes 9 to 12 fall to
+            ' Case < 13, and any other mode inserts nothing.
             Select Case objAssemblyGearTeq.Mode_Planet
 
                 Case Options.PlanetMode.NotPlanet
                     MessageBox.Show("The active GearTeq assembly is not a planet system.", "GearTraxSE", MessageBoxButtons.OK)
-                    ' Decimal_Places is restored before this early return because the exit skips
-                    ' the restore at the end.
                     objOptions.Decimal_Places = intDecPlcs
                     Exit Sub
 
@@ -95,7 +93,7 @@ Partial Module CadRoutines
 
                         Dim intJ As Short
                         ' Each note line ends with vbCrLf, including the last one.
-                        For intJ = 0 To CInt(strNote.Length - 1)
+                        For intJ = 0 To strNote.Length - 1
                             strCurString = strCurString & strNote(intJ) & vbCrLf
                         Next intJ
 
@@ -114,7 +112,7 @@ Partial Module CadRoutines
                 Case < 9
                     If AsText = True Then
                         Dim intJ As Short
-                        For intJ = 0 To CInt(strNote.Length - 1)
+                        For intJ = 0 To strNote.Length - 1
                             strCurString = strCurString & strNote(intJ) & vbCrLf
                         Next intJ
 
@@ -130,7 +128,7 @@ Partial Module CadRoutines
                 Case < 13
                     If AsText = True Then
                         Dim intJ As Short
-                        For intJ = 0 To CInt(strNote.Length - 1)
+                        For intJ = 0 To strNote.Length - 1
                             strCurString = strCurString & strNote(intJ) & vbCrLf
                         Next intJ
 
@@ -197,7 +195,7 @@ Partial Module CadRoutines
             If objSheet Is Nothing Then Exit Sub
 
             Dim intJ As Short
-            For intJ = 0 To CInt(strNote.Length - 1)
+            For intJ = 0 To strNote.Length - 1
                 strCurString = strCurString & strNote(intJ) & vbCrLf
             Next intJ
 
@@ -252,7 +250,7 @@ Partial Module CadRoutines
             If objSheet Is Nothing Then Exit Sub
 
             Dim intJ As Short
-            For intJ = 0 To CInt(strNote.Length - 1)
+            For intJ = 0 To strNote.Length - 1
                 strCurString = strCurString & strNote(intJ) & vbCrLf
             Next intJ
 
@@ -347,10 +345,10 @@ Partial Module CadRoutines
         Dim strCurValue As String = ""
 
         Dim arrValueNames() As String = {""}
-        Dim intValueNumber As Short
+        Dim intLastQuote As Short
         ' Position of the last double quote. A string with no quotes gives 0, so the loop never
         ' runs and only the initial empty entry remains.
-        intValueNumber = CShort(InStrRev(strSEAnno, """", -1, CompareMethod.Binary))
+        intLastQuote = InStrRev(strSEAnno, """", -1, CompareMethod.Binary)
 
         Dim i As Short = 0
         Dim x As Short = 0
@@ -360,9 +358,9 @@ Partial Module CadRoutines
         ' The annotation string supplies only property names, each wrapped in a pair of double
         ' quotes. For `a "X" b "Y"` the last quote is at 11, the pairs are 3..5 and 9..11, and the
         ' loop ends as {"", "X", "Y"}.
-        Do While (i + 1) < intValueNumber
-            x = CShort(InStr(i + 1, strSEAnno, """", CompareMethod.Binary))
-            i = CShort(InStr(x + 1, strSEAnno, """", CompareMethod.Binary))
+        Do While (i + 1) < intLastQuote
+            x = InStr(i + 1, strSEAnno, """", CompareMethod.Binary)
+            i = InStr(x + 1, strSEAnno, """", CompareMethod.Binary)
             ' The array grows before the pair is checked, so every pass adds a slot. A pass with
             ' no closing quote or an empty pair leaves its slot unset.
             ReDim Preserve arrValueNames(arrValueNames.Length)
@@ -370,7 +368,7 @@ Partial Module CadRoutines
                 Exit Do
             Else
                 If (i - x) - 1 >= 0 Then
-                    strTName = Mid$(strSEAnno, x + 1, (i - x) - 1).ToString
+                    strTName = Mid$(strSEAnno, x + 1, (i - x) - 1)
                     If strTName <> "" Then
                         arrValueNames(arrValueNames.Length - 1) = strTName
                     End If
@@ -378,7 +376,7 @@ Partial Module CadRoutines
             End If
             ' The next search starts after the closing quote, so that quote is never reused as an
             ' opening one.
-            i = CShort(i + 1)
+            i = i + 1
         Loop
 
         Dim objActiveSheet As Sheet = objDraft.ActiveSheet
@@ -387,7 +385,7 @@ Partial Module CadRoutines
             Dim strCurPropName As String = ""
             Dim intGap As Short = 37
             Dim intS As Short
-            For intS = 0 To CShort(arrValueNames.Length - 1)
+            For intS = 0 To arrValueNames.Length - 1
 
                 ' Chr(13) separates entries. Nothing is prepended until the text is longer than 5
                 ' characters, so the box does not start with a blank line.
@@ -434,8 +432,8 @@ Partial Module CadRoutines
             Dim strCurPropName As String
             Dim intCurRow As Short = 1
 
-            Dim strTitPlaceStart As Short
-            Dim strTitPlaceEnd As Short
+            Dim intTitPlaceStart As Short
+            Dim intTitPlaceEnd As Short
             Dim strTitle As String
             Dim str As String
             ' One row is added per array entry up front. Each failed property lookup below removes
@@ -473,9 +471,9 @@ Partial Module CadRoutines
             ' The title is everything after the first "." in the runtime type name.
             ' "GearTraxSE.Spur" gives start 11 and length 15, so Right(..., 4) is "Spur" and the
             ' title is "SPUR DATA".
-            strTitPlaceStart = CShort(InStr(objActiveComponent.GetType.ToString, ".", CompareMethod.Binary))
-            strTitPlaceEnd = CShort(objActiveComponent.GetType.ToString.Length)
-            strTitle = Right(objActiveComponent.GetType.ToString, strTitPlaceEnd - strTitPlaceStart)
+            intTitPlaceStart = InStr(objActiveComponent.GetType.ToString, ".", CompareMethod.Binary)
+            intTitPlaceEnd = objActiveComponent.GetType.ToString.Length
+            strTitle = Right(objActiveComponent.GetType.ToString, intTitPlaceEnd - intTitPlaceStart)
 
             objTt.Value = strTitle.ToUpper & " DATA"
             objTt.Position = SolidEdgeDraft.TitlePosition.seTitlePositionCenter

@@ -142,8 +142,7 @@ Partial Module CadRoutines
             SetCustomInfo(objCadPart, PreString & "Code Tooth Thickness", "", mySpur.Code_Tooth_Thickness.ToString, 0, Action)
             SetCustomInfo(objCadPart, PreString & "mgAGMA Quality Class", "", myGear.AGMA_Class.ToString, 0, Action)
             SetCustomInfo(objCadPart, PreString & "mgCode Tooth Thickness", "", myGear.Code_Tooth_Thickness.ToString, 0, Action)
-            ' These tolerance values are passed without ToString, so Option Strict Off converts
-            ' them to the argument type of SetCustomInfo.
+            ' These tolerance values are already text, so they are passed without ToString.
             SetCustomInfo(objCadPart, PreString & "Radial Runout", "", mySpur.Radial_Runout, 0, Action)
             SetCustomInfo(objCadPart, PreString & "Pitch Variation", "", mySpur.Pitch_Variation, 0, Action)
             SetCustomInfo(objCadPart, PreString & "Profile", "", mySpur.Profile, 0, Action)

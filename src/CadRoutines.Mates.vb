@@ -99,12 +99,7 @@ Partial Module CadRoutines
                               ByVal myTweek As Double, ByVal Direction As WormGearSet.Direction)
 
         Dim objDraw As SolidEdgeDraft.DrawingDocument
-        Dim frmCurrent As frmGearTrax
-        ' Using the form type as a value refers to its default instance, so the status text goes
-        ' to the shared main window.
-        frmCurrent = frmGearTrax
-
-        frmCurrent.DrawStatusText("Cavity cutting the wheel")
+        frmGearTrax.DrawStatusText("Cavity cutting the wheel")
 
         Dim objAssyDoc As SolidEdgeAssembly.AssemblyDocument = objAssy
 
@@ -201,12 +196,7 @@ Partial Module CadRoutines
                                      ByVal PlaneDistanceMeters As Double, ByVal dblHalfPitch As Double, ByVal strRack As String,
                                             ByVal strPinion As String, ByVal strArcName As String)
 
-        Dim frmCurrent As frmGearTrax
-        ' Using the form type as a value refers to its default instance, so the status text goes
-        ' to the shared main window.
-        frmCurrent = frmGearTrax
-
-        frmCurrent.DrawStatusText("Adding rack mates")
+        frmGearTrax.DrawStatusText("Adding rack mates")
 
     End Sub
 
@@ -221,10 +211,7 @@ Partial Module CadRoutines
 
         '### Added PlaneDistance to offset fixed point for gear spacer boss- 11-28-09
 
-        Dim frmCurrent As frmGearTrax
-        frmCurrent = frmGearTrax
-
-        frmCurrent.DrawStatusText("Adding mates")
+        frmGearTrax.DrawStatusText("Adding mates")
 
     End Sub
 
@@ -235,9 +222,7 @@ Partial Module CadRoutines
         '##### Revised mate naming to accomodate other names that could be assembled
 
 
-        Dim frmCurrent As frmGearTrax
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding gear mates")
+        frmGearTrax.DrawStatusText("Adding gear mates")
 
     End Sub
 
@@ -374,11 +359,7 @@ Partial Module CadRoutines
                                         ByVal sngRotationRAD As Single, ByVal strPart1 As String, ByVal intInstance1 As Short,
                                         ByVal strPart2 As String, ByVal intInstance2 As Short, ByVal strJoinedPart As String, ByVal strAssyName As String, ByVal blnFlipGearMate As Boolean)
 
-        Dim frmCurrent As frmGearTrax
-        ' Using the form type as a value refers to its default instance, so the status text goes
-        ' to the shared main window.
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding worm mates")
+        frmGearTrax.DrawStatusText("Adding worm mates")
 
         ' The assembly comes from Default1.objCadAssy rather than the objAssy argument, so that
         ' must be set before calling.
@@ -497,11 +478,7 @@ Partial Module CadRoutines
 
         'Add the gear mates
 
-        Dim frmCurrent As frmGearTrax
-        ' Using the form type as a value refers to its default instance, so the status text goes
-        ' to the shared main window.
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding gear mates")
+        frmGearTrax.DrawStatusText("Adding gear mates")
 
 
         ' The assembly comes from Default1.objCadAssy rather than the objAssy argument, so that
@@ -633,10 +610,9 @@ Partial Module CadRoutines
 
                 If Not objGearMate Is Nothing Then
                     Try
-                        ' Under Option Strict Off this is resolved at run time. If the property is
-                        ' not available, the exception is discarded and the relation stays as
-                        ' created.
-                        objGearMate.fixedrotate = False
+                        ' If setting FixedRotate fails, the exception is discarded and the
+                        ' relation stays as created.
+                        objGearMate.FixedRotate = False
                     Catch ex As Exception
                     End Try
 
@@ -716,9 +692,7 @@ Partial Module CadRoutines
     Public Sub AddCadSplineMate(ByVal objAssy As Object, ByVal dblTeeth1 As Double, ByVal dblTeeth2 As Double, ByVal CenterDistanceMeters As Double,
                                         ByVal PlaneDistanceMeters As Double, ByVal strPart1 As String, ByVal strTrailer1 As String, ByVal strPart2 As String, ByVal strTrailer2 As String)
         '2016 Version
-        Dim frmCurrent As frmGearTrax
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding shaft mates")
+        frmGearTrax.DrawStatusText("Adding shaft mates")
 
 
     End Sub
@@ -728,17 +702,13 @@ Partial Module CadRoutines
                                         ByVal blnRotateHalfTooth As Boolean)
 
         '2016 Version
-        Dim frmCurrent As frmGearTrax
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding shaft mates")
+        frmGearTrax.DrawStatusText("Adding shaft mates")
 
     End Sub
     Public Sub AddCadNoneMate(ByVal objAssy As Object, ByVal PlaneDistanceMeters As Double, ByVal strPart As String, ByVal strTrailer As String)
         'This sub just lines up the origin, putting the XY plane on top
 
-        Dim frmCurrent As frmGearTrax
-        frmCurrent = frmGearTrax
-        frmCurrent.DrawStatusText("Adding basic mates")
+        frmGearTrax.DrawStatusText("Adding basic mates")
 
     End Sub
 
