@@ -202,7 +202,7 @@ Module CreateModelsGTX
                         ' its outcome does not affect the return value.
                         CreateAdvanceWormGearRev1(DirectCast(objC, WormGearSet), myAP, "", System.Windows.Forms.Application.StartupPath)
                     Else
-                        If CreatePartInCad(objC, myAP, "", 1) = False Then
+                        If CreatePartInCad(objC, myAP, "", enumPartNumber.GEARNUMBER) = False Then
                             frmGearTrax.blnCreatingModel = False
                             Return False
                         End If
@@ -219,14 +219,14 @@ Module CreateModelsGTX
 
         ElseIf TypeOf objC Is ACMEScrewThreadSet Then
 
-            If CreatePartInCad(objC, myAP, "", 10) = False Then
+            If CreatePartInCad(objC, myAP, "", IPartType.Nut) = False Then
                 MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                 frmGearTrax.blnCreatingModel = False
                 Return False
             End If
 
-            If CreatePartInCad(objC, myAP, "", 11) = False Then
+            If CreatePartInCad(objC, myAP, "", IPartType.Screw) = False Then
                 MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                 frmGearTrax.blnCreatingModel = False
@@ -242,14 +242,14 @@ Module CreateModelsGTX
                 ' do not match that value, so nothing is built twice.
                 If .Create_Lobes_and_or_Pins = CycloidalCreation.Both_Pin_and_Lobe Then
 
-                    If CreatePartInCad(objC, myAP, "", 12) = False Then
+                    If CreatePartInCad(objC, myAP, "", IPartType.CycloidalLobes) = False Then
                         MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                         frmGearTrax.blnCreatingModel = False
                         Return False
                     End If
 
-                    If CreatePartInCad(objC, myAP, "", 13) = False Then
+                    If CreatePartInCad(objC, myAP, "", IPartType.CycloidalPins) = False Then
                         MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                         frmGearTrax.blnCreatingModel = False
@@ -260,7 +260,7 @@ Module CreateModelsGTX
 
                 If .Create_Lobes_and_or_Pins = CycloidalCreation.Lobe_Model Then
 
-                    If CreatePartInCad(objC, myAP, "", 12) = False Then
+                    If CreatePartInCad(objC, myAP, "", IPartType.CycloidalLobes) = False Then
                         MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                         frmGearTrax.blnCreatingModel = False
@@ -270,7 +270,7 @@ Module CreateModelsGTX
                 ElseIf .Create_Lobes_and_or_Pins = CycloidalCreation.Pin_Model Then
 
 
-                    If CreatePartInCad(objC, myAP, "", 13) = False Then
+                    If CreatePartInCad(objC, myAP, "", IPartType.CycloidalPins) = False Then
                         MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
 
                         frmGearTrax.blnCreatingModel = False
@@ -299,7 +299,7 @@ Module CreateModelsGTX
     ''' </summary>
     Public Sub CreateAll(ByVal strPath As String, ByVal strAssyName As String)
 
-        Dim decAngle As Single
+        Dim sngAngle As Single
         Dim objC As Object
         Dim colObjectCreated As New Collection
         Dim blnObjectCreated As Boolean
@@ -372,7 +372,6 @@ Module CreateModelsGTX
 
         End If
 
-        'this is only for WormSet collection positions
         If objAssemblyGearTeq.colAssyPositions.Count = 0 Then
             ' With no positions, nothing is built and no assembly is started.
             frmGearTrax.blnCreatingModel = False
@@ -437,7 +436,7 @@ Module CreateModelsGTX
 
                                     ' The first part that fails ends the whole run. Files already
                                     ' written stay on disk, and no assembly is started.
-                                    If CreatePartInCad(objC, myAssyPosition, strBasePartString, 1) = False Then
+                                    If CreatePartInCad(objC, myAssyPosition, strBasePartString, enumPartNumber.GEARNUMBER) = False Then
                                         MessageBox.Show(objC.strName & "_wheel" & strPartExtension & " was not created and/or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
                                         frmGearTrax.blnCreatingModel = False
                                         Exit Sub
@@ -457,7 +456,7 @@ Module CreateModelsGTX
                     ElseIf TypeOf objC Is ACMEScrewThreadSet Then
                         strBasePartString = strModelpath & objC.strName & "_nut" & strPartExtension
 
-                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, 10) = False Then
+                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, IPartType.Nut) = False Then
                             MessageBox.Show(objC.strName & "_nut" & strPartExtension & " was not created and/or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
                             frmGearTrax.blnCreatingModel = False
                             Exit Sub
@@ -465,7 +464,7 @@ Module CreateModelsGTX
 
                         strBasePartString = strModelpath & objC.strName & "_screw" & strPartExtension
 
-                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, 11) = False Then
+                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, IPartType.Screw) = False Then
                             MessageBox.Show(objC.strName & "_screw" & strPartExtension & " was not created and/or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
                             frmGearTrax.blnCreatingModel = False
                             Exit Sub
@@ -476,14 +475,14 @@ Module CreateModelsGTX
 
                         strBasePartString = strModelpath & objC.strName & "Lobes" & strPartExtension
 
-                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, 12) = False Then
+                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, IPartType.CycloidalLobes) = False Then
                             MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
                             frmGearTrax.blnCreatingModel = False
                             Exit Sub
                         End If
 
                         strBasePartString = strModelpath & objC.strName & "Pins" & strPartExtension
-                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, 13) = False Then
+                        If CreatePartInCad(objC, myAssyPosition, strBasePartString, IPartType.CycloidalPins) = False Then
                             MessageBox.Show(objC.strName & " was not created or saved in CAD.", "GearTraxSE", MessageBoxButtons.OK)
                             frmGearTrax.blnCreatingModel = False
                             Exit Sub
@@ -530,7 +529,7 @@ Module CreateModelsGTX
         Next
 
         Dim objNewAssy As Object = Nothing
-        Dim objC2 As Object = Nothing  'for names in gearsets
+        Dim objOccurrence As Object = Nothing
         Dim strC As String = ""
         Dim strFilePath As String = ""
         Dim dblSpacing As Double
@@ -575,13 +574,13 @@ Module CreateModelsGTX
                 With DirectCast(objC, WormGearSet)
                     If .Create_Worm_and_or_Wheel = WormGearSet.CreateWormWheel.Both_models_and_assembly Or .Create_Worm_and_or_Wheel = WormGearSet.CreateWormWheel.Both_models_only Or .Create_Worm_and_or_Wheel = WormGearSet.CreateWormWheel.Wheel_only Then
 
-                        objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
+                        objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
                         , myAssyPosition.dblX * dblCadScaling _
                         , myAssyPosition.dblY * dblCadScaling _
                         , myAssyPosition.dblZ * dblCadScaling _
                         , 0, 0, 0, myAssyPosition.sngMateCompensateAngle, "Z"c)
 
-                        If objC2 Is Nothing Then
+                        If objOccurrence Is Nothing Then
                             MessageBox.Show(strFilePath & "  add is nothing")
                         End If
 
@@ -596,13 +595,13 @@ Module CreateModelsGTX
 
                         ' The worm sits one center distance further along Y than the wheel, turned
                         ' PiOver2 by the second rotation argument.
-                        objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
+                        objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
                         , myAssyPosition.dblX * dblCadScaling _
                         , (dblSpacing + myAssyPosition.dblY) * dblCadScaling _
                         , myAssyPosition.dblZ * dblCadScaling _
                         , 0, PiOver2, 0, 0, "Z"c)
 
-                        If objC2 Is Nothing Then
+                        If objOccurrence Is Nothing Then
                             MessageBox.Show(strFilePath & "  add is nothing")
                         End If
 
@@ -616,13 +615,13 @@ Module CreateModelsGTX
                 strFilePath = strModelpath & objC.strName & "_nut" & strPartExtension
 
 
-                objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
+                objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
                 , myAssyPosition.dblX * dblCadScaling _
                 , myAssyPosition.dblY * dblCadScaling _
                 , myAssyPosition.dblZ * dblCadScaling _
                 , 0, 0, 0, myAssyPosition.sngMateCompensateAngle, "Z"c)
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
@@ -633,13 +632,13 @@ Module CreateModelsGTX
 
                 ' The screw shares the nut's origin but gets Pi where the nut gets the
                 ' compensation angle.
-                objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
+                objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath, "Default" _
                 , myAssyPosition.dblX * dblCadScaling _
                 , myAssyPosition.dblY * dblCadScaling _
                 , myAssyPosition.dblZ * dblCadScaling _
                 , 0, 0, 0, Pi, "Z"c)
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
@@ -650,13 +649,13 @@ Module CreateModelsGTX
 
                 strFilePath = strModelpath & objC.strName & "Pins" & strPartExtension
 
-                objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
+                objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
                     , "Default", myAssyPosition.dblX * dblCadScaling _
                     , myAssyPosition.dblY * dblCadScaling _
                     , myAssyPosition.dblZ * dblCadScaling _
                     , 0, 0, 0, myAssyPosition.sngMateCompensateAngle, "Z"c)
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
@@ -664,14 +663,14 @@ Module CreateModelsGTX
 
                 ' The lobes share the pins' origin but get Pi where the pins get the compensation
                 ' angle.
-                objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
+                objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
                     , "Default", myAssyPosition.dblX * dblCadScaling _
                     , myAssyPosition.dblY * dblCadScaling _
                     , myAssyPosition.dblZ * dblCadScaling _
                     , 0, 0, 0, Pi, "Z"c)
 
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
@@ -686,13 +685,13 @@ Module CreateModelsGTX
 
                 strFilePath = strModelpath & objC.strName & strPartExtension
 
-                objC2 = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
+                objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strFilePath _
                     , "Default", myAssyPosition.dblX * dblCadScaling _
                     , myAssyPosition.dblY * dblCadScaling _
                     , myAssyPosition.dblZ * dblCadScaling _
                     , 0, 0, 0, myAssyPosition.sngMateCompensateAngle, "Z"c)
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show(strFilePath & "  add is nothing")
                 End If
 
@@ -700,7 +699,7 @@ Module CreateModelsGTX
 
 
             Else
-                Dim dblSngRotAngle As Double = 0
+                Dim dblRotAngle As Double = 0
 
                 If Right(objC.strName, 4) = ".par" Then
 
@@ -710,7 +709,7 @@ Module CreateModelsGTX
                 End If
                 If TypeOf objC Is Bevel Then
 
-                    objC2 = AddToAssemblyBevelSE(app, objCadAssy _
+                    objOccurrence = AddToAssemblyBevelSE(app, objCadAssy _
                                                 , strModelpath _
                                                 & objC.strName & strPartExtension _
                                                 , objC.strName, myAssyPosition.dblX * dblCadScaling _
@@ -726,33 +725,32 @@ Module CreateModelsGTX
 
                 ElseIf TypeOf objC Is SplineInternal Then
 
-                    Dim itemp As SplineInternal = DirectCast(objC, SplineInternal)
                     ' An internal spline is turned by half a tooth pitch. For example, 24 teeth
                     ' give Pi/24, about 0.131 rad or 7.5 degrees. Every other part in this branch
                     ' keeps 0.
-                    dblSngRotAngle = Pi / itemp.intNumberOfTeeth
+                    dblRotAngle = Pi / DirectCast(objC, SplineInternal).intNumberOfTeeth
                     ' An internal spline with a Bore mate is not placed in this pass.
                     If myAssyPosition.Mate_Type <> MateType.Bore Then
 
-                        objC2 = AddToAssemblyComponentSE(app, objCadAssy _
+                        objOccurrence = AddToAssemblyComponentSE(app, objCadAssy _
                             , strModelpath & objC.strName & strPartExtension, objC.strName, myAssyPosition.dblX * dblCadScaling _
                             , myAssyPosition.dblY * dblCadScaling _
                             , myAssyPosition.dblZ * dblCadScaling _
-                            , 0, 0, 0, myAssyPosition.sngMateCompensateAngle + dblSngRotAngle, "Z"c)
+                            , 0, 0, 0, myAssyPosition.sngMateCompensateAngle + dblRotAngle, "Z"c)
 
                     End If
 
                 Else
 
-                    objC2 = AddToAssemblyComponentSE(app, objCadAssy _
+                    objOccurrence = AddToAssemblyComponentSE(app, objCadAssy _
                         , strModelpath & objC.strName & strPartExtension, objC.strName, myAssyPosition.dblX * dblCadScaling _
                         , myAssyPosition.dblY * dblCadScaling _
                         , myAssyPosition.dblZ * dblCadScaling _
-                        , 0, 0, 0, myAssyPosition.sngMateCompensateAngle + dblSngRotAngle, "Z"c)
+                        , 0, 0, 0, myAssyPosition.sngMateCompensateAngle + dblRotAngle, "Z"c)
 
                 End If
 
-                If objC2 Is Nothing Then
+                If objOccurrence Is Nothing Then
                     MessageBox.Show("Could not add " & strModelpath & objC.strName & strPartExtension & "  to the assembly.")
 
                     Exit Sub
@@ -814,19 +812,19 @@ Module CreateModelsGTX
 
                     ElseIf TypeOf objC Is Spur Then
 
-                        Dim objOpt As Spur = DirectCast(objC, Spur)
-                        If objOpt.External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
+                        Dim objSpur As Spur = DirectCast(objC, Spur)
+                        If objSpur.External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
 
                             If Not objParent Is Nothing Then
                                 If myAssyPosition.intMateType = MateType.Gear Then
                                     Dim strPartName As String
                                     Dim dblDiameter As Double
-                                    If objOpt.External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
+                                    If objSpur.External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
                                         strPartName = "Arc1@AuxiliarySketch" + objParent.strName
                                         dblDiameter = objParent.dblpitchdiameter
                                     Else
-                                        dblDiameter = objOpt.dblPitchDiameter
-                                        strPartName = "Arc1@AuxiliarySketch" & objOpt.strName
+                                        dblDiameter = objSpur.dblPitchDiameter
+                                        strPartName = "Arc1@AuxiliarySketch" & objSpur.strName
                                     End If
 
                                     ' The rack is offset by half its circular pitch. Its mate uses
@@ -834,8 +832,8 @@ Module CreateModelsGTX
                                     AddCadRackToGearMates(objCadAssy, dblDiameter _
                                                     , (myAssyPosition.dblCenterDistanceActual) * dblCadScaling _
                                                     , myAssyPosition.dblZ * dblCadScaling _
-                                                    , (objOpt.dblCirclePitch / 2) * dblCadScaling _
-                                                    , objOpt.strName & "-1@" & strAssyName _
+                                                    , (objSpur.dblCirclePitch / 2) * dblCadScaling _
+                                                    , objSpur.strName & "-1@" & strAssyName _
                                                     , objParent.strName & "-1@" & strAssyName _
                                                      , strPartName)
                                 End If
@@ -863,7 +861,7 @@ Module CreateModelsGTX
                                 If TypeOf objParent Is WormGearSet Then ' mate where worm and gear intersect
                                     Dim objWorm As WormGearSet = CType(objParent, WormGearSet)
                                     Dim dblGearAngle As Double
-                                    If objOpt.Crowning_Type = 0 Then
+                                    If objSpur.Crowning_Type = CrowningType.None Then
                                         ' tan(helix) times half the face width gives the sideways
                                         ' shift at the face edge, and atan of that over the pitch
                                         ' radius turns it into an angle. For example, helix 5
@@ -880,9 +878,9 @@ Module CreateModelsGTX
                                     Dim blnReverseDirection As Boolean = False
                                     If objWorm.Direction_Gear = WormGearSet.Direction.Right_Hand Then blnReverseDirection = True
 
-                                    AddCadHelicalToWormMates(objCadAssy, objOpt.intNumberOfTeeth, objWorm.intThreads,
+                                    AddCadHelicalToWormMates(objCadAssy, objSpur.intNumberOfTeeth, objWorm.intThreads,
                                                      (myAssyPosition.dblY) * dblCadScaling, dblGearAngle,
-                                                     objOpt.strName, myAssyPosition.intInstance _
+                                                     objSpur.strName, myAssyPosition.intInstance _
                                                                    , objParent.strName + "_worm", myAssyPosition.objParentAssyPosition.intInstance _
                                                                    , "", strAssyName, blnReverseDirection)
 
@@ -892,22 +890,22 @@ Module CreateModelsGTX
                                     If strUnfixedCadGearParent = "" Then
                                         ' The axial offset passed is the parent's Z minus this
                                         ' position's Z, scaled.
-                                        AddCadGearMates(objCadAssy, objOpt.intNumberOfTeeth, objParent.intNumberOfTeeth _
+                                        AddCadGearMates(objCadAssy, objSpur.intNumberOfTeeth, objParent.intNumberOfTeeth _
                                                                        , myAssyPosition.dblX * dblCadScaling _
                                                                        , myAssyPosition.dblY * dblCadScaling _
                                                                        , (myAssyPosition.objParentAssyPosition.dblZ - myAssyPosition.dblZ) _
                                                                        * dblCadScaling, myAssyPosition.sngMateCompensateAngle _
-                                                                       , objOpt.strName, myAssyPosition.intInstance _
+                                                                       , objSpur.strName, myAssyPosition.intInstance _
                                                                        , objParent.strName, myAssyPosition.objParentAssyPosition.intInstance _
                                                                        , "", strAssyName)
                                     Else
 
-                                        AddCadGearMates(objCadAssy, objOpt.intNumberOfTeeth, objParent.intNumberOfTeeth _
+                                        AddCadGearMates(objCadAssy, objSpur.intNumberOfTeeth, objParent.intNumberOfTeeth _
                                                                      , myAssyPosition.dblX * dblCadScaling _
                                                                      , myAssyPosition.dblY * dblCadScaling _
                                                                      , (myAssyPosition.objParentAssyPosition.dblZ - myAssyPosition.dblZ) _
                                                                        * dblCadScaling, myAssyPosition.sngMateCompensateAngle _
-                                                                       , objOpt.strName, myAssyPosition.intInstance _
+                                                                       , objSpur.strName, myAssyPosition.intInstance _
                                                                        , strFixedCadGearParent, myAssyPosition.objParentAssyPosition.intInstance _
                                                                        , strUnfixedCadGearParent, strAssyName)
                                     End If
@@ -917,9 +915,9 @@ Module CreateModelsGTX
 
                                     ' A nonzero shaft angle between the spur and its parent is
                                     ' mated as a face-gear pair.
-                                    AddCadFaceGearMates(objCadAssy, objOpt.intNumberOfTeeth, objParent.intNumberOfTeeth _
+                                    AddCadFaceGearMates(objCadAssy, objSpur.intNumberOfTeeth, objParent.intNumberOfTeeth _
                                                 , myAssyPosition.dblX * dblCadScaling _
-                                                , myAssyPosition.dblZ * dblCadScaling, 0, myAssyPosition.sngMateCompensateAngle, objOpt.strName, myAssyPosition.intInstance _
+                                                , myAssyPosition.dblZ * dblCadScaling, 0, myAssyPosition.sngMateCompensateAngle, objSpur.strName, myAssyPosition.intInstance _
                                                 , objParent.strName, myAssyPosition.objParentAssyPosition.intInstance, strAssyName)
 
                                 End If
@@ -936,11 +934,11 @@ Module CreateModelsGTX
                             ' share of one turn per tooth. For example, length 2 and lead 0.5 give
                             ' 2 leads; over 40 teeth that is 2/40 of 2 Pi, about 0.314 rad. The
                             ' result is narrowed to Single.
-                            Dim dblAngleIncrement As Single = CSng((.dblWormLength / 2 / .dblGearLead + 0) _
-                            / .intNumberOfTeeth * Pi * 2)
+                            Dim sngAngleIncrement As Single = (.dblWormLength / 2 / .dblGearLead + 0) _
+                            / .intNumberOfTeeth * Pi * 2
 
                             AddCadWormsMates(objCadAssy, .intNumberOfTeeth, .intThreads,
-                                .Direction_Gear, .dblCenterDistance * dblCadScaling, dblAngleIncrement _
+                                .Direction_Gear, .dblCenterDistance * dblCadScaling, sngAngleIncrement _
                                 , objC.strName & "_wheel-1@" & strAssyName, objC.strName & "_worm-1@" & strAssyName)
 
                         End With
@@ -955,8 +953,8 @@ Module CreateModelsGTX
                     ElseIf TypeOf objC Is CycloidalSet Then
 
                         With DirectCast(objC, CycloidalSet)
-                            AddCadCycloidalMates(objCadAssy, DirectCast(objC, CycloidalSet), .strName & "Lobes.par:1", .strName & "Pins.par:1", DirectCast(objC, CycloidalSet).intLobes + 1 _
-                                                , DirectCast(objC, CycloidalSet).intLobes, DirectCast(objC, CycloidalSet).dblEccentricRadius)
+                            AddCadCycloidalMates(objCadAssy, DirectCast(objC, CycloidalSet), .strName & "Lobes.par:1", .strName & "Pins.par:1", .intLobes + 1 _
+                                                , .intLobes, .dblEccentricRadius)
                         End With
 
                     ElseIf TypeOf objC Is Elliptical Then
@@ -1007,31 +1005,31 @@ Module CreateModelsGTX
                                    "_worm-1@" & strAssyName)
 
                         With DirectCast(objC, WormGearSet)
-                            Dim intTeeth_Per_Thread As Short = CShort(.dblWormLength / 2 / .dblWormLead + 1)
-                            ' decAngle is declared once for the whole call. A worm with more than
+                            Dim intTeeth_Per_Thread As Short = .dblWormLength / 2 / .dblWormLead + 1
+                            ' sngAngle is declared once for the whole call. A worm with more than
                             ' 10 threads keeps the angle set for the previous worm, or 0 if there
                             ' was none.
                             Select Case .intThreads
                                 Case 1
-                                    decAngle = PiOver2
+                                    sngAngle = PiOver2
                                 Case 2
-                                    decAngle = Pi * 2
+                                    sngAngle = Pi * 2
                                 Case 3
-                                    decAngle = PiOver2
+                                    sngAngle = PiOver2
                                 Case 4
-                                    decAngle = Pi / 4
+                                    sngAngle = Pi / 4
                                 Case 5
-                                    decAngle = PiOver2
+                                    sngAngle = PiOver2
                                 Case 6
-                                    decAngle = 0
+                                    sngAngle = 0
                                 Case 7
-                                    decAngle = PiOver2
+                                    sngAngle = PiOver2
                                 Case 8
-                                    decAngle = Pi / 8
+                                    sngAngle = Pi / 8
                                 Case 9
-                                    decAngle = PiOver2
+                                    sngAngle = PiOver2
                                 Case 10
-                                    decAngle = 0
+                                    sngAngle = 0
                             End Select
 
                             ' Worm-to-wheel mates are added only when both models were built. A
@@ -1040,7 +1038,7 @@ Module CreateModelsGTX
 
 
                                 AddCadWormsMates(objCadAssy, .intNumberOfTeeth, .intThreads,
-                                   .Direction_Gear, .dblCenterDistance * dblCadScaling, decAngle _
+                                   .Direction_Gear, .dblCenterDistance * dblCadScaling, sngAngle _
                                    , objC.strName & "_wheel-1@" & strAssyName, objC.strName & "_worm-1@" & strAssyName)
 
                             End If
@@ -1059,8 +1057,8 @@ Module CreateModelsGTX
 
                         With DirectCast(objC, CycloidalSet)
                             AddCadCycloidalMates(objCadAssy, DirectCast(objC, CycloidalSet), .strName & "Lobes.par:1", .strName _
-                            & "Pins.par:1", DirectCast(objC, CycloidalSet).intLobes + 1 _
-                            , DirectCast(objC, CycloidalSet).intLobes, DirectCast(objC, CycloidalSet).dblEccentricRadius)
+                            & "Pins.par:1", .intLobes + 1 _
+                            , .intLobes, .dblEccentricRadius)
 
 
                         End With
@@ -1098,12 +1096,12 @@ Module CreateModelsGTX
                                     Dim X As Double = myAssyPosition.dblX * dblCadScaling * Cos(objAssemblyGearTeq.dblPlanetPosition(intIndex) * Deg2Rad)
                                     Dim Y As Double = myAssyPosition.dblX * dblCadScaling * Sin(objAssemblyGearTeq.dblPlanetPosition(intIndex) * Deg2Rad)
 
-                                    objC2 = AddToAssemblyComponentSE(app, objCadAssy, strModelpath & objC.strName & strPartExtension _
+                                    objOccurrence = AddToAssemblyComponentSE(app, objCadAssy, strModelpath & objC.strName & strPartExtension _
                                         , "Default", X _
                                         , Y _
                                         , myAssyPosition.dblZ * dblCadScaling _
                                         , 0, 0, 0, 0, "Z"c)
-                                    If objC2 Is Nothing Then
+                                    If objOccurrence Is Nothing Then
                                         MessageBox.Show(strModelpath & objC.strName & strPartExtension & "  add is nothing")
                                     End If
 
