@@ -5,13 +5,13 @@ Public Class frmCadEditModels
     Protected m_strConfigInternalIDs() As String
     ''' <summary>The suffix of the sketch and feature names: the component's name, or the one chosen in the list.</summary>
     Private m_strConfigName As String = ""
-    ''' <summary>The bevel pair being edited, named so ProcessCustomProperty finds each one's mate.</summary>
+    ''' <summary>The mates ProcessCustomProperty takes for a bevel whose strName is "myBevelEdit01" or "myBevelEdit02"; this screen does not set them.</summary>
     Public myBevelEdit01 As Bevel
     Public myBevelEdit02 As Bevel
     ''' <summary>
-    ''' RestoreOriginanlComponent copies the saved settings into this object.
+    ''' RestoreOriginalComponent copies the saved settings into this object.
     ''' </summary>
-    Private objChance As Object
+    Private objEditComponent As Object
     ''' <summary>
     ''' This is the temporary SOAP copy used to restore the original component. It lives in the
     ''' application startup folder and is removed in FormClosing.
@@ -643,7 +643,7 @@ Public Class frmCadEditModels
                 ' This must run before SelectedObject is cleared on the next line, because the
                 ' restore chooses which Duplicate routine to call from the type of the selected
                 ' object.
-                RestoreOriginanlComponent()
+                RestoreOriginalComponent()
                 grdEditModels.SelectedObject = Nothing
             End If
         End If
@@ -664,9 +664,9 @@ Public Class frmCadEditModels
         myPoint.Y = (5 + DefaultGTX.objGearTeq.Location.Y)
 
         Me.Location = myPoint
-        objChance = Default1.objActiveComponent
-        grdEditModels.SelectedObject = objChance
-        MakeDuplicate(objChance)
+        objEditComponent = Default1.objActiveComponent
+        grdEditModels.SelectedObject = objEditComponent
+        MakeDuplicate(objEditComponent)
         UpdateAllConfigList()
     End Sub
     ''' <summary>
@@ -706,12 +706,12 @@ Public Class frmCadEditModels
     End Function
 
     ''' <summary>
-    ''' Order matters here: RestoreOriginanlComponent picks its copy routine from the type of
+    ''' Order matters here: RestoreOriginalComponent picks its copy routine from the type of
     ''' SelectedObject, so the grid is reset to the restored component only after it.
     ''' </summary>
     Private Sub btnReload_Click(sender As Object, e As EventArgs) Handles btnReload.Click
-        RestoreOriginanlComponent()
-        grdEditModels.SelectedObject = objChance
+        RestoreOriginalComponent()
+        grdEditModels.SelectedObject = objEditComponent
         UpdateAllConfigList()
     End Sub
 
@@ -760,7 +760,7 @@ Public Class frmCadEditModels
             Dim myAP As AssyPosition = Nothing
 
             ' Spur racks and worm gear sets stop the update with a message. Any type without a
-            ' branch here still falls through to the bore, keyway, auxiliary sketch and pattern
+            ' branch here still falls through to the bore, hub, keyway, auxiliary sketch and pattern
             ' steps below.
             If TypeOf grdEditModels.SelectedObject Is Spur Then
                 If CType(grdEditModels.SelectedObject, Spur).External_Internal_Rack = Spur.ExternalInternalRack.Rack Then
@@ -770,7 +770,7 @@ Public Class frmCadEditModels
                     Exit Sub
                 End If
                 ' Each stage's message is appended on its own line, and an empty string means no
-                ' message. The collected text is shown once, at the end.
+                ' message. The collected text is shown once.
                 strTemp = UpdateSpur(objCad, strConfigName, objCadPart, myAP)
                 If strTemp <> "" Then
                     strMsg = strMsg & vbCrLf & strTemp
@@ -908,12 +908,12 @@ Public Class frmCadEditModels
         Dim myStream As New IO.FileStream(m_strFullPathName, IO.FileMode.Create)
 
         myFormatter.Serialize(myStream, objSave)
-        ' Closing the stream releases the file, so RestoreOriginanlComponent can later open it
+        ' Closing the stream releases the file, so RestoreOriginalComponent can later open it
         ' with FileMode.Open.
         myStream.Close()
     End Sub
 
-    Private Sub RestoreOriginanlComponent()
+    Private Sub RestoreOriginalComponent()
         Dim myFormatter As New SoapFormatter(Nothing, New StreamingContext(StreamingContextStates.File))
         Dim objTemp As Object = Nothing
 
@@ -939,21 +939,21 @@ Public Class frmCadEditModels
         ' Each kind the screen edits has its copy routine.
         If objTemp IsNot Nothing Then
             If TypeOf grdEditModels.SelectedObject Is Spur Then
-                DuplicateSpur(CType(objTemp, Spur), objChance)
+                DuplicateSpur(CType(objTemp, Spur), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is Sprocket Then
-                DuplicateSprocket(CType(objTemp, Sprocket), objChance)
+                DuplicateSprocket(CType(objTemp, Sprocket), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is BeltPulley Then
-                DuplicateBeltPulley(CType(objTemp, BeltPulley), objChance)
+                DuplicateBeltPulley(CType(objTemp, BeltPulley), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is WormGearSet Then
-                DuplicateWormGearSet(CType(objTemp, WormGearSet), objChance)
+                DuplicateWormGearSet(CType(objTemp, WormGearSet), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is Bevel Then
-                DuplicateBevel(CType(objTemp, Bevel), objChance)
+                DuplicateBevel(CType(objTemp, Bevel), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is GearBelt Then
-                DuplicateGearBelt(CType(objTemp, GearBelt), objChance)
+                DuplicateGearBelt(CType(objTemp, GearBelt), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is SplineExternal Then
-                DuplicateSpline(CType(objTemp, SplineExternal), objChance)
+                DuplicateSpline(CType(objTemp, SplineExternal), objEditComponent)
             ElseIf TypeOf grdEditModels.SelectedObject Is SplineInternal Then
-                DuplicateSpline(CType(objTemp, SplineInternal), objChance)
+                DuplicateSpline(CType(objTemp, SplineInternal), objEditComponent)
             End If
         End If
 

@@ -4,11 +4,11 @@ Public Class frmWormInspection
     End Sub
 
     Private Sub frmWormInspection_Load(sender As Object, e As EventArgs) Handles Me.Load
-        UpdateTABS()
+        UpdateTextBoxes()
     End Sub
 
 
-    Private Sub UpdateTABS()
+    Private Sub UpdateTextBoxes()
 
         txtMOWPinDiameter.Text = DefaultGTX.objWorm01.Pin_Diameter
         txtMOWOver3Pins.Text = DefaultGTX.objWorm01.Worm_Measurement_Over_3_Pins
@@ -21,7 +21,7 @@ Public Class frmWormInspection
         If e.KeyChar = ChrW(Keys.Enter) AndAlso sender.readonly = False Then
             DefaultGTX.objWorm01.Pin_Diameter = sender.text
             ' Rereads both boxes so the over-pins value matches the new diameter.
-            UpdateTABS()
+            UpdateTextBoxes()
         Else : Exit Sub
         End If
     End Sub
@@ -33,6 +33,6 @@ Public Class frmWormInspection
     Private Sub btnResetMOW_Click(sender As Object, e As EventArgs) Handles btnResetMOW.Click
         DefaultGTX.objWorm01.blnUseAutoPin = True
         ' Refresh so both boxes show the worm's values after the flag changes.
-        UpdateTABS()
+        UpdateTextBoxes()
     End Sub
 End Class
