@@ -148,11 +148,11 @@ Partial Module CadRoutines
 
 
                 If intInnerLoop = 0 Then 'First point
-                    objKeyPoints(intInnerLoop) = CType(1, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = SolidEdgeConstants.KeyPointType.igKeyPointStart
                 ElseIf intInnerLoop = 7 Then 'Last point
-                    objKeyPoints(intInnerLoop) = CType(2, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = SolidEdgeConstants.KeyPointType.igKeyPointEnd
                 Else 'All the rest of the points
-                    objKeyPoints(intInnerLoop) = CType(32, SolidEdgeConstants.KeyPointType)
+                    objKeyPoints(intInnerLoop) = SolidEdgeConstants.KeyPointType.igKeyPointMiddle
                 End If
 
                 'Get the point coordinates we want to use for the points
@@ -172,7 +172,7 @@ Partial Module CadRoutines
             Try
                 ' The count 8 must match the eight point types and the 24 coordinates. If any of
                 ' the three curves fails, the whole call returns Nothing after the message.
-                CadKeyPointCurve = objKeyPointCurves.AddEx(8, objPointTypes, objParent, objKeyPoints, dblPointCoords, CType(1, SolidEdgePart.KeypointEndConditionConstants), CType(1, SolidEdgePart.KeypointEndConditionConstants))
+                CadKeyPointCurve = objKeyPointCurves.AddEx(8, objPointTypes, objParent, objKeyPoints, dblPointCoords, SolidEdgePart.KeypointEndConditionConstants.seKeypointEndConditionNatural, SolidEdgePart.KeypointEndConditionConstants.seKeypointEndConditionNatural)
             Catch objEx As Exception
                 MessageBox.Show("Solid Edge Is Not able to create the curve required for completing the bevel gear tooth.", "GearTraxSE", MessageBoxButtons.OK)
                 Return Nothing
@@ -242,13 +242,13 @@ Partial Module CadRoutines
         CoordSys1.Visible = False
         CoordSys2.Visible = False
 
-        objNewRefPoints(0) = CoordSys.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
-        objNewRefPoints(1) = CoordSys1.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
-        objNewRefPoints(2) = CoordSys2.Axis(CType(1, SolidEdgePart.CoordinateSystemFeatureConstants))
+        objNewRefPoints(0) = CoordSys.Axis(SolidEdgePart.CoordinateSystemFeatureConstants.seCoordSysXAxis)
+        objNewRefPoints(1) = CoordSys1.Axis(SolidEdgePart.CoordinateSystemFeatureConstants.seCoordSysXAxis)
+        objNewRefPoints(2) = CoordSys2.Axis(SolidEdgePart.CoordinateSystemFeatureConstants.seCoordSysXAxis)
 
-        objPointType(0) = CType(1, SolidEdgeConstants.KeyPointType)
-        objPointType(1) = CType(1, SolidEdgeConstants.KeyPointType)
-        objPointType(2) = CType(1, SolidEdgeConstants.KeyPointType)
+        objPointType(0) = SolidEdgeConstants.KeyPointType.igKeyPointStart
+        objPointType(1) = SolidEdgeConstants.KeyPointType.igKeyPointStart
+        objPointType(2) = SolidEdgeConstants.KeyPointType.igKeyPointStart
 
         Dim plane3 As SolidEdgePart.RefPlane
         plane3 = MyNewAD.RefPlanes.AddBy3Points(3, objNewRefPoints, objPointType, False)

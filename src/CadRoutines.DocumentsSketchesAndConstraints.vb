@@ -160,7 +160,7 @@ Partial Module CadRoutines
 
         Dim VP(objCol.Count - 1) As Long
         For i As Short = 0 To objCol.Count - 1
-            VP(i) = 48
+            VP(i) = SolidEdgePart.FeaturePropertyConstants.igProfileBasedCrossSection
         Next
 
         Dim objModel As SolidEdgePart.Model = objCadPart.Models(1)
@@ -175,9 +175,9 @@ Partial Module CadRoutines
             ' The profile count, the profile array and the VP array must all have the same length.
             ' The constant arguments are passed through to AddSimple unchanged.
             objLoftCutout = objLoftCutouts.AddSimple(objCol.Count, objArrayProfiles, VP, OriginArray,
-                                              CType(4, SolidEdgePart.FeaturePropertyConstants),
-                                              CType(44, SolidEdgePart.FeaturePropertyConstants),
-                                              CType(44, SolidEdgePart.FeaturePropertyConstants))
+                                              SolidEdgePart.FeaturePropertyConstants.igInside,
+                                              SolidEdgePart.FeaturePropertyConstants.igNone,
+                                              SolidEdgePart.FeaturePropertyConstants.igNone)
         Catch ex As Exception
             ' If the automatic loft fails, the user is asked to cut it by hand; after OK the first
             ' lofted cutout in the model is taken as the result, and if the model has none,

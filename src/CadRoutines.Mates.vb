@@ -74,8 +74,8 @@ Partial Module CadRoutines
             ' The pin and lobe counts go in as the two ratio values in that order, so swapping the
             ' arguments swaps the ratio.
             objAssyDoc.Relations3d.AddGear(objRef1, objRef2,
-                                      CType(0, SolidEdgeAssembly.Relation3dGearTypeConstants),
-                                      CType(0, SolidEdgeAssembly.Relation3dGearRatioTypeConstants),
+                                      SolidEdgeAssembly.Relation3dGearTypeConstants.igRelation3dGearTypeRotaryRotary,
+                                      SolidEdgeAssembly.Relation3dGearRatioTypeConstants.igRelation3dGearRatioTypeNumberOfTurns,
                                       intPins, intLobes)
 
         Catch ex As Exception
@@ -98,7 +98,7 @@ Partial Module CadRoutines
                               ByVal intThreads As Short,
                               ByVal myTweek As Double, ByVal Direction As WormGearSet.Direction)
 
-        Dim objDraw As SolidEdgeDraft.DrawingDocument
+        Dim objDraw As SolidEdgeDraft.DraftDocument
         frmGearTrax.DrawStatusText("Cavity cutting the wheel")
 
         Dim objAssyDoc As SolidEdgeAssembly.AssemblyDocument = objAssy
@@ -329,7 +329,7 @@ Partial Module CadRoutines
             For Each objFace In objFaces
                 ' The first side face whose geometry type equals this constant is kept. If no face
                 ' matches, objFace1 stays Nothing.
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objFace1 = objFace
                     Exit For
                 End If
@@ -341,7 +341,7 @@ Partial Module CadRoutines
             objFaces = objExtPart2.SideFaces
 
             For Each objFace In objFaces
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objFace2 = objFace
                     Exit For
                 End If
@@ -441,7 +441,7 @@ Partial Module CadRoutines
             For Each objFace In objFaces
                 ' The first side face with this geometry type is kept. If there is none, the face
                 ' stays Nothing.
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objFace1 = objFace
                     Exit For
                 End If
@@ -453,7 +453,7 @@ Partial Module CadRoutines
             objFaces = objExtPart2.SideFaces
 
             For Each objFace In objFaces
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objFace2 = objFace
                     Exit For
                 End If
@@ -576,7 +576,7 @@ Partial Module CadRoutines
 
                 ' The first side face of the first protrusion with this geometry type is kept. If
                 ' there is none, objGearCircle stays Nothing and no gear relation is added.
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objGearCircle = objFace
                     Exit For
                 End If
@@ -592,7 +592,7 @@ Partial Module CadRoutines
 
             For Each objFace In objFaces
 
-                If objFace.Geometry.Type = -114972029 Then
+                If objFace.Geometry.Type = GNTTypePropertyConstants.igCylinder Then
                     objFace2 = objFace
                     Exit For
                 End If
@@ -605,8 +605,8 @@ Partial Module CadRoutines
 
                 Dim objGearMate As SolidEdgeAssembly.GearRelation3d
                 ' The teeth counts go in as the two ratio values in part 1, part 2 order. Unlike
-                ' AddCadCycloidalMates, this call passes ratio type 1.
-                objGearMate = objRelations3d.AddGear(objAxisReference1, objAxisReference2, CType(0, SolidEdgeAssembly.Relation3dGearTypeConstants), CType(1, SolidEdgeAssembly.Relation3dGearRatioTypeConstants), dblTeeth1, dblTeeth2)
+                ' AddCadCycloidalMates, this call gives the ratio as numbers of teeth.
+                objGearMate = objRelations3d.AddGear(objAxisReference1, objAxisReference2, SolidEdgeAssembly.Relation3dGearTypeConstants.igRelation3dGearTypeRotaryRotary, SolidEdgeAssembly.Relation3dGearRatioTypeConstants.igRelation3dGearRatioTypeNumberOfTeeth, dblTeeth1, dblTeeth2)
 
                 If Not objGearMate Is Nothing Then
                     Try

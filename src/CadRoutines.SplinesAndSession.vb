@@ -84,7 +84,7 @@ Partial Module CadRoutines
             ' The three guide curves are the paths, each starting at keypoint 0, and the closed
             ' quadrilateral is the single section. The count 3 matches the three entries in each
             ' path array.
-            cutout0 = objModel.SweptCutouts.Add(3, vntControlSection, vntKeypointPropType, 1, objProfiles, vntProfilePropType, vntKeyPoints, 0, SolidEdgePart.FeaturePropertyConstants.igCutoutThroughAll, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, objSketchPlane, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, Nothing)
+            cutout0 = objModel.SweptCutouts.Add(3, vntControlSection, vntKeypointPropType, 1, objProfiles, vntProfilePropType, vntKeyPoints, 0, SolidEdgePart.FeaturePropertyConstants.igThroughAll, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, objSketchPlane, SolidEdgePart.FeaturePropertyConstants.igCutoutExtrudeToObject, 0, Nothing)
         Catch ex As Exception
 
             ' If the sweep fails, the user cuts it by hand, and the first swept cutout in the
@@ -163,21 +163,21 @@ Partial Module CadRoutines
         ' With a single point there is no end keypoint, so the curve is not tied to edge 3.
         For ndx = 0 To size - 1
             If ndx = 0 Then
-                objKeyPoints(ndx) = CONSTANTS.KeyPointType.igStart
-                vntPointType(ndx) = PointTypeConstants.igPointOnPath
+                objKeyPoints(ndx) = CONSTANTS.KeyPointType.igKeyPointStart
+                vntPointType(ndx) = PointTypeConstants.igKeyPoint
                 vntPath(ndx) = objEdges.Item(1)
             ElseIf ndx = size - 1 Then
-                objKeyPoints(ndx) = KeyPointType.igEnd
-                vntPointType(ndx) = PointTypeConstants.igPointOnPath
+                objKeyPoints(ndx) = KeyPointType.igKeyPointEnd
+                vntPointType(ndx) = PointTypeConstants.igKeyPoint
                 vntPath(ndx) = objEdges.Item(3)
             Else
-                objKeyPoints(ndx) = CONSTANTS.KeyPointType.igMiddle
-                vntPointType(ndx) = PointTypeConstants.igPointOnPath
+                objKeyPoints(ndx) = CONSTANTS.KeyPointType.igKeyPointMiddle
+                vntPointType(ndx) = PointTypeConstants.igKeyPoint
                 vntPath(ndx) = Nothing
             End If
         Next
 
-        objReturn = objKeyPointCurves.AddEx(size, vntPointType, vntPath, objKeyPoints, Points, SolidEdgeConstants.KeypointEndConditionConstants.igKeyPointNormal, SolidEdgeConstants.KeypointEndConditionConstants.igKeyPointNormal)
+        objReturn = objKeyPointCurves.AddEx(size, vntPointType, vntPath, objKeyPoints, Points, SolidEdgeConstants.KeypointEndConditionConstants.seKeypointEndConditionNatural, SolidEdgeConstants.KeypointEndConditionConstants.seKeypointEndConditionNatural)
         If objReturn IsNot Nothing Then
             objReturn.Name = myName
         End If

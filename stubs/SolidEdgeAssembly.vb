@@ -11,12 +11,12 @@ Namespace SolidEdgeAssembly
     End Enum
 
     Public Enum Relation3dGearTypeConstants
-        seGearRotationRotation = 0
+        igRelation3dGearTypeRotaryRotary = 0
     End Enum
 
     Public Enum Relation3dGearRatioTypeConstants
-        seGearRatio = 0
-        seGearTeeth = 1
+        igRelation3dGearRatioTypeNumberOfTurns = 0
+        igRelation3dGearRatioTypeNumberOfTeeth = 1
     End Enum
 
     Public Class AssemblyDocument

@@ -2,19 +2,19 @@
 ' program names, with the numbers its code implies.
 Namespace SolidEdgeConstants
 
-    ''' <summary>Which point of an element: 1 start and 2 end (as the code numbers them), 32 a point between.</summary>
+    ''' <summary>Which point of an element: its start, its end, or a point between.</summary>
     Public Enum KeyPointType
-        igStart = 1
-        igEnd = 2
-        igMiddle = 32
+        igKeyPointStart = 1
+        igKeyPointEnd = 2
+        igKeyPointMiddle = 32
     End Enum
 
     Public Enum PointTypeConstants
-        igPointOnPath = 1
+        igKeyPoint = 1
     End Enum
 
     Public Enum KeypointEndConditionConstants
-        igKeyPointNormal = 1
+        seKeypointEndConditionNatural = 1
     End Enum
 
     Public Enum FeatureTopologyQueryTypeConstants

@@ -9,10 +9,6 @@ Namespace SolidEdgeDraft
         seTitlePositionCenter = 1
     End Enum
 
-    ''' <summary>Declared by callers only.</summary>
-    Public Class DrawingDocument
-    End Class
-
     Public Class DraftDocument
         Inherits SolidEdgeDocument
 

@@ -8,9 +8,13 @@ Namespace SolidEdgeGeometry
         igQueryAll = 1
     End Enum
 
+    Public Enum GNTTypePropertyConstants
+        igCylinder = -114972029
+    End Enum
+
     ''' <summary>The kind of surface a face lies on, as Face.Geometry.Type gives it.</summary>
     Friend Enum SurfaceKind
-        Cylinder = -114972029
+        Cylinder = GNTTypePropertyConstants.igCylinder
         Plane = 1
         Cone = 2
         Torus = 3

@@ -11,13 +11,16 @@ Namespace SolidEdgePart
         igLeft = 1
         igRight = 2
         igSymmetric = 3
+        igInside = 4
         igFinite = 13
-        igCutoutThroughAll = 16
+        igThroughAll = 16
         igCutoutExtrudeToObject = 17
         igStart = 21
         igEnd = 22
         igProfilePropClosedProfile = 31
         igKeyPointPropPathKeypoint = 32
+        igNone = 44
+        igProfileBasedCrossSection = 48
     End Enum
 
     ''' <summary>Which side of a plane: igLeft along its normal, igRight against it.</summary>
@@ -27,13 +30,13 @@ Namespace SolidEdgePart
     End Enum
 
     Public Enum KeypointEndConditionConstants
-        igKeyPointNormal = 1
+        seKeypointEndConditionNatural = 1
     End Enum
 
     Public Enum CoordinateSystemFeatureConstants
-        XAxis = 1
-        YAxis = 2
-        ZAxis = 3
+        seCoordSysXAxis = 1
+        seCoordSysYAxis = 2
+        seCoordSysZAxis = 3
     End Enum
 
     Public Enum ProfileValidationType
@@ -188,13 +191,13 @@ Namespace SolidEdgePart
                        Listing.EnumText(GetType(ReferenceElementConstants), NormalSide)})
         End Function
 
-        ''' <summary>The plane through the keypoints (igStart or igEnd) of the first three Elements (edges).</summary>
+        ''' <summary>The plane through the keypoints (igKeyPointStart or igKeyPointEnd) of the first three Elements (edges).</summary>
         Public Function AddBy3Points(NumberOfPoints As Integer, Elements As Object, KeyPoints As Object, FlipNormal As Boolean) As RefPlane
             Dim els = Listing.Items(Elements), kps = Listing.Items(KeyPoints), p As New List(Of Double())
             For i As Integer = 0 To 2
                 Dim e = TryCast(els(i), Edge)
                 If e Is Nothing Then Throw New ArgumentException("Each element must be an edge.")
-                p.Add(If(i < kps.Count AndAlso kps(i) IsNot Nothing AndAlso CInt(kps(i)) = SolidEdgeConstants.KeyPointType.igEnd, e.P2, e.P1))
+                p.Add(If(i < kps.Count AndAlso kps(i) IsNot Nothing AndAlso CInt(kps(i)) = SolidEdgeConstants.KeyPointType.igKeyPointEnd, e.P2, e.P1))
             Next
             Dim r As New RefPlane
             r.Through(p, FlipNormal)
