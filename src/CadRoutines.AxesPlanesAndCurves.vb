@@ -60,22 +60,22 @@ Partial Module CadRoutines
         If Not objAxis Is Nothing Then
             If dblAngle < 0 Then    'Negative angles measured in the opposite direction
                 ' Degrees become radians. A negative angle is
-                ' flipped to its magnitude and placed on the igRight side, so -30 gives 0.5236 rad
-                ' on igRight.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igRight, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                ' flipped to its magnitude and placed on the igNormalSide side, so -30 gives 0.5236 rad
+                ' on igNormalSide.
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igNormalSide, objAxis, SolidEdgePart.ReferenceElementConstants.igPivotEnd, Missing.Value)
             Else
-                ' Zero and positive angles are placed on the igLeft side of plane 3, rotated about
+                ' Zero and positive angles are placed on the igReverseNormalSide side of plane 3, rotated about
                 ' objAxis.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igLeft, objAxis, CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(3), Math.Abs(dblAngle * Deg2Rad), SolidEdgePart.ReferenceElementConstants.igReverseNormalSide, objAxis, SolidEdgePart.ReferenceElementConstants.igPivotEnd, Missing.Value)
             End If
         Else
             If DirSE = HelixDirection.igRight Then
                 ' With no axis, the plane turns about plane 3 starting from plane 1. The angle is
                 ' taken from 90 degrees, so an input of 20 gives 70 degrees (1.2217 rad). The
                 ' helix direction picks the side.
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igLeft, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igReverseNormalSide, objDoc.RefPlanes.Item(3), SolidEdgePart.ReferenceElementConstants.igPivotEnd, Missing.Value)
             Else
-                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igRight, objDoc.RefPlanes.Item(3), CType(4, SolidEdgePart.ReferenceElementConstants), Missing.Value)
+                objRefPlane2 = objDoc.RefPlanes.AddAngularByAngle(objCadPart.RefPlanes(1), (90 - dblAngle) * Deg2Rad, SolidEdgePart.ReferenceElementConstants.igNormalSide, objDoc.RefPlanes.Item(3), SolidEdgePart.ReferenceElementConstants.igPivotEnd, Missing.Value)
             End If
         End If
 
@@ -92,17 +92,17 @@ Partial Module CadRoutines
             ' Front offsets from plane 3, and every other choice offsets from plane 1.
             If PlaneCI = PartFeaturesALL.PlanesCI.Front Then objPlane = objCadPart.RefPlanes(3) Else objPlane = objCadPart.RefPlanes(1)
             If blnFlipDir = False Then
-                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=1)
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=SolidEdgePart.ReferenceElementConstants.igReverseNormalSide)
             Else
-                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=SolidEdgePart.ReferenceElementConstants.igRight)
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=SolidEdgePart.ReferenceElementConstants.igNormalSide)
             End If
         Else
-            ' Only a strictly positive distance uses side 1. Zero and negative distances use their
-            ' magnitude on the igRight side.
+            ' Only a strictly positive distance uses igReverseNormalSide. Zero and negative distances
+            ' use their magnitude on igNormalSide.
             If dblDist > 0 Then
-                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=1)
+                objRefPlaneReturn = objCadPart.RefPlanes.AddParallelByDistance(ParentPLane:=objPlane, Distance:=dblDist, NormalSide:=SolidEdgePart.ReferenceElementConstants.igReverseNormalSide)
             Else
-                objRefPlaneReturn = CType(objCadPart, SolidEdgePart.PartDocument).RefPlanes.AddParallelByDistance(objPlane, Math.Abs(dblDist), SolidEdgePart.ReferenceElementConstants.igRight, Missing.Value, Missing.Value, Missing.Value, Missing.Value)
+                objRefPlaneReturn = CType(objCadPart, SolidEdgePart.PartDocument).RefPlanes.AddParallelByDistance(objPlane, Math.Abs(dblDist), SolidEdgePart.ReferenceElementConstants.igNormalSide, Missing.Value, Missing.Value, Missing.Value, Missing.Value)
             End If
         End If
         CreatePlaneAtOffset = objRefPlaneReturn

@@ -405,7 +405,7 @@ Public Class frmCadEditModels
         Dim objSketch As Object = FindSketch(objCadPart, strSketchName)
         If objSketch Is Nothing Then Return "The sketch " & strSketchName & " was not found in the active part."
         If sk.Sweep.Name <> "" Then Return Edit3PointPlane(objCad, objCadPart, objPartCI, sk.Sweep.SketchesCI(intIndex - 1).dblPlanePoints, strSketchName, objSketch.Plane.Name)
-        objSketch.Plane.ModifyParallelDistance(Math.Abs(sk.SketchLoftTooth.dblXc(intIndex - 1)) * CadScale(objPartCI, CadUnits.ciM), If(sk.SketchLoftTooth.blnPlaneDirection(intIndex - 1), 1, SolidEdgePart.ReferenceElementConstants.igRight))
+        objSketch.Plane.ModifyParallelDistance(Math.Abs(sk.SketchLoftTooth.dblXc(intIndex - 1)) * CadScale(objPartCI, CadUnits.ciM), If(sk.SketchLoftTooth.blnPlaneDirection(intIndex - 1), SolidEdgePart.ReferenceElementConstants.igReverseNormalSide, SolidEdgePart.ReferenceElementConstants.igNormalSide))
         Return ""
 
     End Function

@@ -23,10 +23,11 @@ Namespace SolidEdgePart
         igProfileBasedCrossSection = 48
     End Enum
 
-    ''' <summary>Which side of a plane: igLeft along its normal, igRight against it.</summary>
+    ''' <summary>Which side of a plane, and a pivot's end.</summary>
     Public Enum ReferenceElementConstants
-        igLeft = 1
-        igRight = 2
+        igReverseNormalSide = 1
+        igNormalSide = 2
+        igPivotEnd = 4
     End Enum
 
     Public Enum KeypointEndConditionConstants
@@ -114,10 +115,10 @@ Namespace SolidEdgePart
             Return Vec.Add(Vec.Add(O, U, x), W, y)
         End Function
 
-        ''' <summary>Puts a plane made parallel to another Distance away on side NormalSide (igLeft along the parent's normal, igRight against it).</summary>
+        ''' <summary>Puts a plane made parallel to another Distance away on side NormalSide (igReverseNormalSide the way this stand-in's N of the parent points, igNormalSide the other way).</summary>
         Public Sub ModifyParallelDistance(Distance As Double, NormalSide As Integer)
             If Parent Is Nothing Then Throw New InvalidOperationException("The plane was not made parallel to another.")
-            O = Vec.Add(Parent.O, Parent.N, If(NormalSide = ReferenceElementConstants.igRight, -Distance, Distance))
+            O = Vec.Add(Parent.O, Parent.N, If(NormalSide = ReferenceElementConstants.igNormalSide, -Distance, Distance))
             How = "parallel to " & Listing.Label(Parent) & " distance=" & Listing.F(Distance) & " side=" & Listing.EnumText(GetType(ReferenceElementConstants), NormalSide)
         End Sub
 
@@ -159,7 +160,7 @@ Namespace SolidEdgePart
             Throw New ArgumentException(what & " must be a reference plane.")
         End Function
 
-        ''' <summary>A plane parallel to ParentPlane, Distance away on side NormalSide (igLeft along its normal, igRight against it).</summary>
+        ''' <summary>A plane parallel to ParentPlane, Distance away on side NormalSide (igReverseNormalSide the way this stand-in's N of it points, igNormalSide the other way).</summary>
         Public Function AddParallelByDistance(ParentPlane As Object, Distance As Double, NormalSide As Integer, Optional Pivot As Object = Nothing,
                                               Optional PivotOrigin As Object = Nothing, Optional Local As Object = Nothing, Optional Unused As Object = Nothing) As RefPlane
             Dim pp = Plane(ParentPlane, "ParentPlane"), p As New RefPlane With {.Parent = pp, .U = pp.U, .W = pp.W}
@@ -168,7 +169,7 @@ Namespace SolidEdgePart
         End Function
 
         ''' <summary>
-        ''' ParentPlane turned by Angle (radians; igLeft one way, igRight the other) about Pivot: an axis,
+        ''' ParentPlane turned by Angle (radians; igReverseNormalSide one way, igNormalSide the other) about Pivot: an axis,
         ''' or a plane, whose line of intersection with ParentPlane is then the hinge.
         ''' </summary>
         Public Function AddAngularByAngle(ParentPlane As Object, Angle As Double, NormalSide As Integer, Pivot As Object, PivotOrigin As Integer,
@@ -185,7 +186,7 @@ Namespace SolidEdgePart
                 o = Vec.Scale(Vec.Add(Vec.Scale(n1, h1 - h2 * c), n2, h2 - h1 * c), 1 / kk)
                 k = Vec.Unit(k)
             End If
-            Dim a As Double = If(NormalSide = ReferenceElementConstants.igRight, -Angle, Angle)
+            Dim a As Double = If(NormalSide = ReferenceElementConstants.igNormalSide, -Angle, Angle)
             Return Put(New RefPlane With {.O = Vec.TurnAbout(pp.O, o, k, a), .U = Vec.Turn(pp.U, k, a), .W = Vec.Turn(pp.W, k, a),
                 .How = "angle to " & Listing.Label(pp) & " about " & Listing.Label(Pivot) & " angle=" & Listing.F(Angle) & " side=" &
                        Listing.EnumText(GetType(ReferenceElementConstants), NormalSide)})
