@@ -100,7 +100,7 @@ Partial Module CadRoutines
                         ' The corners are 0.1,0.1 and 0.16,0.125 in API units (metres), a 60 mm by
                         ' 25 mm box. The border sits 5 mm outside the text.
                         Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
                         objTxtBox.BorderOffset = 0.005
                         objTxtBox.Text = strCurString
 
@@ -117,7 +117,7 @@ Partial Module CadRoutines
                         Next intJ
 
                         Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
                         objTxtBox.BorderOffset = 0.005
                         objTxtBox.Text = strCurString
                     Else
@@ -133,7 +133,7 @@ Partial Module CadRoutines
                         Next intJ
 
                         Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+                        objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
                         objTxtBox.BorderOffset = 0.005
                         objTxtBox.Text = strCurString
                     Else
@@ -200,7 +200,7 @@ Partial Module CadRoutines
             Next intJ
 
             Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
             objTxtBox.BorderOffset = 0.005
             objTxtBox.Text = strCurString
 
@@ -255,7 +255,7 @@ Partial Module CadRoutines
             Next intJ
 
             Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
             objTxtBox.BorderOffset = 0.005
             objTxtBox.Text = strCurString
 
@@ -406,7 +406,7 @@ Partial Module CadRoutines
             Next intS
 
             Dim objTxtBox As SolidEdgeFrameworkSupport.TextBox = DirectCast(objActiveSheet.TextBoxes, TextBoxes).AddByTwoPoints(0.1, 0.1, 0, 0.16, 0.125, 0)
-            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.seTextBorderBox
+            objTxtBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderRectangle
             objTxtBox.BorderOffset = 0.005
             objTxtBox.Text = strCurString
 
@@ -427,8 +427,8 @@ Partial Module CadRoutines
             objTable.ShowColumnHeader = True
             objColumn1.Header = "DESCRIPTION"
             objColumn2.Header = "VALUE"
-            objColumn1.DataAlignment = SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.seTextHorizontalAlignmentLeft
-            objColumn2.DataAlignment = SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.seTextHorizontalAlignmentLeft
+            objColumn1.DataAlignment = SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHzAlignLeft
+            objColumn2.DataAlignment = SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHzAlignLeft
             Dim strCurPropName As String
             Dim intCurRow As Short = 1
 

@@ -5,11 +5,11 @@ Imports SolidEdgeFramework
 Namespace SolidEdgeFrameworkSupport
 
     Public Enum TextBorderTypeConstants
-        seTextBorderBox = 1
+        igTextBorderRectangle = 1
     End Enum
 
     Public Enum TextHorizontalAlignmentConstants
-        seTextHorizontalAlignmentLeft = 1
+        igTextHzAlignLeft = 0
     End Enum
 
     ''' <summary>What every 2D element of a sketch has: its sketch, its number among its kind, a style.</summary>
